@@ -119,9 +119,9 @@ Partial Class OutputsControl
         Me.previousbutton.AllowRightClick = False
         Me.previousbutton.AllowRightRepeat = False
         Me.previousbutton.AllowSkin = False
-        Me.previousbutton.CheckBoxStyle = atsskin.SkinButton.SkinCheckBoxStyle.None
+        Me.previousbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.previousbutton.Checked = False
-        Me.previousbutton.CheckStatus = atsskin.StatusType.off
+        Me.previousbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.previousbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.previousbutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer))
         Me.previousbutton.DisabledImage = Nothing
@@ -145,9 +145,9 @@ Partial Class OutputsControl
         Me.nextbutton.AllowRightClick = False
         Me.nextbutton.AllowRightRepeat = False
         Me.nextbutton.AllowSkin = False
-        Me.nextbutton.CheckBoxStyle = atsskin.SkinButton.SkinCheckBoxStyle.None
+        Me.nextbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.nextbutton.Checked = False
-        Me.nextbutton.CheckStatus = atsskin.StatusType.off
+        Me.nextbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.nextbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.nextbutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer))
         Me.nextbutton.DisabledImage = Nothing

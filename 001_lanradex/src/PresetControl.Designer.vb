@@ -207,7 +207,7 @@ Partial Class PresetControl
         Me.nextbutton.AllowSkin = False
         Me.nextbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.nextbutton.Checked = False
-        Me.nextbutton.CheckStatus = atsskin.SkinButton.BCTL.NONE
+        Me.nextbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.nextbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.nextbutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer))
         Me.nextbutton.DisabledImage = Nothing
@@ -233,7 +233,7 @@ Partial Class PresetControl
         Me.previousbutton.AllowSkin = False
         Me.previousbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.previousbutton.Checked = False
-        Me.previousbutton.CheckStatus = atsskin.SkinButton.BCTL.NONE
+        Me.previousbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.previousbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.previousbutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer))
         Me.previousbutton.DisabledImage = Nothing

@@ -28,10 +28,10 @@ Public Class PresetControl
 
     End Sub
 
-    Public Sub Open(ByVal presetrows() As atscommon.cServerDataSet.PRESETSRow)
+    Public Sub Open(ByVal presetrows() As atscommon.MainServerDataSet.PRESETSRow)
         ' Close clears edit mode, so calling Open on an open panel drops any mode set by Setup.
         If statusopen Then Call Close(True)
-        For Each r As atscommon.cServerDataSet.PRESETSRow In presetrows
+        For Each r As atscommon.MainServerDataSet.PRESETSRow In presetrows
             Dim presetid As Integer = r.id
             ' Row ids must be 1 to 100; id 37 sets index 36.
             presetflags(presetid - 1) = True

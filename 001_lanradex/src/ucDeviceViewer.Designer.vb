@@ -127,9 +127,9 @@ Partial Class ucDeviceViewer
         Me.previousbutton.AllowRightClick = False
         Me.previousbutton.AllowRightRepeat = False
         Me.previousbutton.AllowSkin = False
-        Me.previousbutton.CheckBoxStyle = atsskin.SkinCheckBox.SkinCheckBoxStyle.None
+        Me.previousbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.previousbutton.Checked = False
-        Me.previousbutton.CheckStatus = atsskin.SkinButton.CheckStatusEnum.Unchecked
+        Me.previousbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.previousbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.previousbutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(51, Byte), Integer), CType(CType(51, Byte), Integer), CType(CType(51, Byte), Integer))
         Me.previousbutton.DisabledImage = Nothing
@@ -154,9 +154,9 @@ Partial Class ucDeviceViewer
         Me.nextbutton.AllowRightRepeat = False
         Me.nextbutton.AllowSkin = False
         Me.nextbutton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.nextbutton.CheckBoxStyle = atsskin.SkinCheckBox.SkinCheckBoxStyle.None
+        Me.nextbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.nextbutton.Checked = False
-        Me.nextbutton.CheckStatus = atsskin.SkinButton.CheckStatusEnum.Unchecked
+        Me.nextbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.nextbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.nextbutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(51, Byte), Integer), CType(CType(51, Byte), Integer), CType(CType(51, Byte), Integer))
         Me.nextbutton.DisabledImage = Nothing
@@ -197,7 +197,7 @@ Partial Class ucDeviceViewer
         Me.searchtextbox.Properties.AutoHeight = False
         Me.searchtextbox.Properties.MaxLength = 100
         Me.searchtextbox.Size = New System.Drawing.Size(260, 24)
-        Me.searchtextbox.Status = atsskin.SkinTextEdit.SkinTextEditStatus.None
+        Me.searchtextbox.Status = atsskin.SkinTextBox.SkinStatus.NORMAL
         Me.searchtextbox.TabIndex = 20
         Me.searchtextbox.Visible = False
         '

@@ -367,14 +367,14 @@ Public Class ucDeviceViewer : Inherits SkinUserControl
         Else
             devicepermission = admincontext.security.GetRestrictionString(mainservercontext, CameraPermissions.ACTION_VISIBLE)
         End If
-        Dim devicedatarows() As cServerDataSet.DEVICESRow
+        Dim devicedatarows() As MainServerDataSet.DEVICESRow
         If Not showspecial Then
             ' "ALL" means no restriction. Otherwise the string is put into an IN filter as the
             ' list of allowed ids.
             If devicepermission = "ALL" Then
-                devicedatarows = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of cServerDataSet.DEVICESRow)).Select()
+                devicedatarows = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of MainServerDataSet.DEVICESRow)).Select()
             Else
-                devicedatarows = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of cServerDataSet.DEVICESRow)).Select("id IN (" + devicepermission + ")")
+                devicedatarows = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of MainServerDataSet.DEVICESRow)).Select("id IN (" + devicepermission + ")")
             End If
         Else
             ' Special mode shows one row with id 1000, created but not added to the table. Its box
@@ -698,7 +698,7 @@ Public Class ucDeviceViewer : Inherits SkinUserControl
 
         If Not showspecial Then
             ' Looked up by id on every hover. With no matching row the labels are left unchanged.
-            Dim deviceinfo() As cServerDataSet.DEVICESRow = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of cServerDataSet.DEVICESRow)).Select("id=" + atscomm.Converter.ToString(devicenumber))
+            Dim deviceinfo() As MainServerDataSet.DEVICESRow = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of MainServerDataSet.DEVICESRow)).Select("id=" + atscomm.Converter.ToString(devicenumber))
             If deviceinfo.Length = 0 Then Exit Sub
             Dim info As String = deviceinfo(0).name
             If showaddress Then

@@ -332,9 +332,9 @@ Partial Class ucScheduler
         Me.infobutton.AllowRightClick = False
         Me.infobutton.AllowRightRepeat = False
         Me.infobutton.AllowSkin = False
-        Me.infobutton.CheckBoxStyle = atsskin.SkinButtonCheckStyle.CheckBox
+        Me.infobutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.CHECKBOX
         Me.infobutton.Checked = False
-        Me.infobutton.CheckStatus = atsskin.SkinButtonCheckStatus.Unchecked
+        Me.infobutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.infobutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.infobutton.DefaultBackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer), CType(CType(59, Byte), Integer))
         Me.infobutton.DisabledImage = Nothing

@@ -54,7 +54,7 @@ Partial Class fServers
         Me.SButton2.DisabledImage = Nothing
         Me.SButton2.ForeColor = System.Drawing.Color.FromArgb(CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer))
         Me.SButton2.HoverImage = Nothing
-        Me.SButton2.PixelAlign = atsskin.SkinButton.PixelAlignments.Top
+        Me.SButton2.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.TOP
         Me.SButton2.ImageOff = Nothing
         Me.SButton2.Index = 0
         Me.SButton2.Location = New System.Drawing.Point(230, 516)
@@ -81,7 +81,7 @@ Partial Class fServers
         Me.SButton1.Enabled = False
         Me.SButton1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer))
         Me.SButton1.HoverImage = Nothing
-        Me.SButton1.PixelAlign = atsskin.SkinButton.PixelAlignments.Top
+        Me.SButton1.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.TOP
         Me.SButton1.ImageOff = Nothing
         Me.SButton1.Index = 0
         Me.SButton1.Location = New System.Drawing.Point(134, 516)

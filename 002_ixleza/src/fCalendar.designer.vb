@@ -36,14 +36,14 @@ Partial Class fCalendar
         Me.SButton1.AllowRightClick = False
         Me.SButton1.AllowRightRepeat = False
         Me.SButton1.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.SButton1.CheckBoxStyle = atsskin.Skin.BUTTON_CHECKBOXSTYLE.CSBNormal
+        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton1.Checked = False
-        Me.SButton1.CheckStatus = atsskin.Skin.BUTTON_CHECKSTATUS.CSBEmpty
+        Me.SButton1.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton1.Cursor = System.Windows.Forms.Cursors.Hand
         Me.SButton1.DisabledImage = Nothing
         Me.SButton1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer))
         Me.SButton1.HoverImage = Nothing
-        Me.SButton1.PixelAlign = atsskin.Skin.ALIGNOPTION.AOLeft
+        Me.SButton1.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.LEFT
         Me.SButton1.ImageOff = Nothing
         Me.SButton1.Index = 0
         Me.SButton1.Location = New System.Drawing.Point(88, 260)

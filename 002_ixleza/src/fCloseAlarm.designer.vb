@@ -54,7 +54,7 @@ Partial Class fCloseAlarm
         Me.SButton1.AllowRightClick = False
         Me.SButton1.AllowRightRepeat = False
         Me.SButton1.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NORMAL
+        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton1.Checked = False
         Me.SButton1.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton1.Cursor = System.Windows.Forms.Cursors.Hand
@@ -79,7 +79,7 @@ Partial Class fCloseAlarm
         Me.SButton2.AllowRightClick = False
         Me.SButton2.AllowRightRepeat = False
         Me.SButton2.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.SButton2.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NORMAL
+        Me.SButton2.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton2.Checked = False
         Me.SButton2.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton2.Cursor = System.Windows.Forms.Cursors.Hand
@@ -159,7 +159,7 @@ Partial Class fCloseAlarm
         Me.SButton3.AllowRightClick = False
         Me.SButton3.AllowRightRepeat = False
         Me.SButton3.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.SButton3.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NORMAL
+        Me.SButton3.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton3.Checked = False
         Me.SButton3.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton3.Cursor = System.Windows.Forms.Cursors.Hand
@@ -183,7 +183,7 @@ Partial Class fCloseAlarm
         Me.deletebutton.AllowEllipsis = False
         Me.deletebutton.AllowRightClick = False
         Me.deletebutton.AllowRightRepeat = False
-        Me.deletebutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NORMAL
+        Me.deletebutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.deletebutton.Checked = False
         Me.deletebutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.deletebutton.Cursor = System.Windows.Forms.Cursors.Hand
@@ -207,7 +207,7 @@ Partial Class fCloseAlarm
         Me.addbutton.AllowEllipsis = False
         Me.addbutton.AllowRightClick = False
         Me.addbutton.AllowRightRepeat = False
-        Me.addbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NORMAL
+        Me.addbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.addbutton.Checked = False
         Me.addbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.addbutton.Cursor = System.Windows.Forms.Cursors.Hand

@@ -62,7 +62,7 @@ Partial Class fDualLogin
         Me.loginbutton.AllowEllipsis = False
         Me.loginbutton.AllowRightClick = False
         Me.loginbutton.AllowRightRepeat = False
-        Me.loginbutton.CheckBoxStyle = atsskin.SkinButton.SkinCheckBoxStyle.NONE
+        Me.loginbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.loginbutton.Checked = False
         Me.loginbutton.checkstatus = 0
         Me.loginbutton.Cursor = System.Windows.Forms.Cursors.Hand
@@ -73,7 +73,7 @@ Partial Class fDualLogin
         Me.loginbutton.Index = 0
         Me.loginbutton.Location = New System.Drawing.Point(192, 104)
         Me.loginbutton.Name = "loginbutton"
-        Me.loginbutton.PixelAlign = atsskin.SkinButton.SkinPixelAlign.NONE
+        Me.loginbutton.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.NONE
         Me.loginbutton.Size = New System.Drawing.Size(80, 28)
         Me.loginbutton.TabIndex = 5
         Me.loginbutton.Text = "login"
@@ -84,7 +84,7 @@ Partial Class fDualLogin
         Me.leavebutton.AllowEllipsis = False
         Me.leavebutton.AllowRightClick = False
         Me.leavebutton.AllowRightRepeat = False
-        Me.leavebutton.CheckBoxStyle = atsskin.SkinButton.SkinCheckBoxStyle.NONE
+        Me.leavebutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.leavebutton.Checked = False
         Me.leavebutton.checkstatus = 0
         Me.leavebutton.Cursor = System.Windows.Forms.Cursors.Hand
@@ -96,7 +96,7 @@ Partial Class fDualLogin
         Me.leavebutton.Index = 0
         Me.leavebutton.Location = New System.Drawing.Point(288, 104)
         Me.leavebutton.Name = "leavebutton"
-        Me.leavebutton.PixelAlign = atsskin.SkinButton.SkinPixelAlign.NONE
+        Me.leavebutton.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.NONE
         Me.leavebutton.Size = New System.Drawing.Size(80, 28)
         Me.leavebutton.TabIndex = 6
         Me.leavebutton.Text = "leave"
@@ -156,7 +156,7 @@ Partial Class fDualLogin
         Me.infobutton1.AllowEllipsis = False
         Me.infobutton1.AllowRightClick = False
         Me.infobutton1.AllowRightRepeat = False
-        Me.infobutton1.CheckBoxStyle = atsskin.SkinButton.SkinCheckBoxStyle.NONE
+        Me.infobutton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.infobutton1.Checked = False
         Me.infobutton1.checkstatus = 0
         Me.infobutton1.Cursor = System.Windows.Forms.Cursors.Hand
@@ -168,7 +168,7 @@ Partial Class fDualLogin
         Me.infobutton1.Index = 0
         Me.infobutton1.Location = New System.Drawing.Point(156, 106)
         Me.infobutton1.Name = "infobutton1"
-        Me.infobutton1.PixelAlign = atsskin.SkinButton.SkinPixelAlign.FLOOR
+        Me.infobutton1.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.FLOOR
         Me.infobutton1.Size = New System.Drawing.Size(28, 24)
         Me.infobutton1.TabIndex = 4
         Me.infobutton1.Tag = ""
@@ -217,7 +217,7 @@ Partial Class fDualLogin
         Me.logoutbutton.AllowRightClick = False
         Me.logoutbutton.AllowRightRepeat = False
         Me.logoutbutton.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.logoutbutton.CheckBoxStyle = atsskin.SkinButton.SkinCheckBoxStyle.NONE
+        Me.logoutbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.logoutbutton.Checked = False
         Me.logoutbutton.checkstatus = 0
         Me.logoutbutton.Cursor = System.Windows.Forms.Cursors.Hand
@@ -228,7 +228,7 @@ Partial Class fDualLogin
         Me.logoutbutton.Index = 0
         Me.logoutbutton.Location = New System.Drawing.Point(146, 62)
         Me.logoutbutton.Name = "logoutbutton"
-        Me.logoutbutton.PixelAlign = atsskin.SkinButton.SkinPixelAlign.NONE
+        Me.logoutbutton.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.NONE
         Me.logoutbutton.Size = New System.Drawing.Size(80, 28)
         Me.logoutbutton.TabIndex = 2
         Me.logoutbutton.Text = "logout"

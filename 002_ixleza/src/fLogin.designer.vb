@@ -43,14 +43,14 @@ Partial Class fLogin
         Me.SButton1.AllowEllipsis = False
         Me.SButton1.AllowRightClick = False
         Me.SButton1.AllowRightRepeat = False
-        Me.SButton1.CheckBoxStyle = atsskin.Skin.BUTTON_CHECKBOXSTYLE.CSBNormal
+        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton1.Checked = False
-        Me.SButton1.CheckStatus = atsskin.Skin.BUTTON_CHECKSTATUS.CSBEmpty
+        Me.SButton1.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton1.Cursor = System.Windows.Forms.Cursors.Hand
         Me.SButton1.DisabledImage = Nothing
         Me.SButton1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer))
         Me.SButton1.HoverImage = Nothing
-        Me.SButton1.PixelAlign = atsskin.Skin.ALIGNOPTION.AOLeft
+        Me.SButton1.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.LEFT
         Me.SButton1.ImageOff = Nothing
         Me.SButton1.Index = 0
         Me.SButton1.Location = New System.Drawing.Point(180, 104)
@@ -69,7 +69,7 @@ Partial Class fLogin
         Me.TextBox2.Properties.MaxLength = 50
         Me.TextBox2.Properties.PasswordChar = Global.Microsoft.VisualBasic.ChrW(9679)
         Me.TextBox2.Size = New System.Drawing.Size(208, 28)
-        Me.TextBox2.Status = atsskin.Skin.CONTROL_STATUS.CsOFF
+        Me.TextBox2.Status = atsskin.SkinTextBox.SkinStatus.NORMAL
         Me.TextBox2.TabIndex = 3
         '
         'TextBox1
@@ -80,7 +80,7 @@ Partial Class fLogin
         Me.TextBox1.Properties.AutoHeight = False
         Me.TextBox1.Properties.MaxLength = 50
         Me.TextBox1.Size = New System.Drawing.Size(208, 28)
-        Me.TextBox1.Status = atsskin.Skin.CONTROL_STATUS.CsOFF
+        Me.TextBox1.Status = atsskin.SkinTextBox.SkinStatus.NORMAL
         Me.TextBox1.TabIndex = 1
         '
         'Label2

@@ -53,9 +53,9 @@ Partial Class fMessageBox
         Me.secondbutton.AllowRightClick = False
         Me.secondbutton.AllowRightRepeat = False
         Me.secondbutton.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.secondbutton.CheckBoxStyle = atsskin.SkinButton.CheckBoxStyleType.NONE
+        Me.secondbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.secondbutton.Checked = False
-        Me.secondbutton.CheckStatus = atsskin.SkinButton.CheckStatusType.OFF
+        Me.secondbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.secondbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.secondbutton.DisabledImage = Nothing
         Me.secondbutton.ForeColor = System.Drawing.Color.FromArgb(CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer))
@@ -64,7 +64,7 @@ Partial Class fMessageBox
         Me.secondbutton.Index = 0
         Me.secondbutton.Location = New System.Drawing.Point(112, 68)
         Me.secondbutton.Name = "secondbutton"
-        Me.secondbutton.PixelAlign = atsskin.SkinButton.PixelAlignType.NONE
+        Me.secondbutton.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.NONE
         Me.secondbutton.Size = New System.Drawing.Size(80, 28)
         Me.secondbutton.TabIndex = 1
         Me.secondbutton.Text = "second"
@@ -78,9 +78,9 @@ Partial Class fMessageBox
         Me.firstbutton.AllowRightClick = False
         Me.firstbutton.AllowRightRepeat = False
         Me.firstbutton.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.firstbutton.CheckBoxStyle = atsskin.SkinButton.CheckBoxStyleType.NONE
+        Me.firstbutton.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.firstbutton.Checked = False
-        Me.firstbutton.CheckStatus = atsskin.SkinButton.CheckStatusType.OFF
+        Me.firstbutton.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.firstbutton.Cursor = System.Windows.Forms.Cursors.Hand
         Me.firstbutton.DisabledImage = Nothing
         Me.firstbutton.ForeColor = System.Drawing.Color.FromArgb(CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer), CType(CType(245, Byte), Integer))
@@ -89,7 +89,7 @@ Partial Class fMessageBox
         Me.firstbutton.Index = 0
         Me.firstbutton.Location = New System.Drawing.Point(16, 68)
         Me.firstbutton.Name = "firstbutton"
-        Me.firstbutton.PixelAlign = atsskin.SkinButton.PixelAlignType.NONE
+        Me.firstbutton.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.NONE
         Me.firstbutton.Size = New System.Drawing.Size(80, 28)
         Me.firstbutton.TabIndex = 0
         Me.firstbutton.Text = "first"

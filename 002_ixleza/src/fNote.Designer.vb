@@ -46,9 +46,9 @@ Partial Class fNote
         Me.SButton1.AllowRightClick = False
         Me.SButton1.AllowRightRepeat = False
         Me.SButton1.Anchor = System.Windows.Forms.AnchorStyles.Top
-        Me.SButton1.CheckBoxStyle = atsskin.CheckBoxStyleType.None
+        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton1.Checked = False
-        Me.SButton1.CheckStatus = atsskin.SkinButton.CheckedBackColorsType.Status
+        Me.SButton1.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton1.Cursor = System.Windows.Forms.Cursors.Hand
         Me.SButton1.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.SButton1.DisabledImage = Nothing
@@ -58,7 +58,7 @@ Partial Class fNote
         Me.SButton1.Index = 0
         Me.SButton1.Location = New System.Drawing.Point(148, 284)
         Me.SButton1.Name = "SButton1"
-        Me.SButton1.PixelAlign = atsskin.PixelAlignType.Left
+        Me.SButton1.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.LEFT
         Me.SButton1.Size = New System.Drawing.Size(80, 28)
         Me.SButton1.TabIndex = 10
         Me.SButton1.Text = "SButton1"
@@ -72,9 +72,9 @@ Partial Class fNote
         Me.SButton2.AllowRightClick = False
         Me.SButton2.AllowRightRepeat = False
         Me.SButton2.Anchor = System.Windows.Forms.AnchorStyles.Top
-        Me.SButton2.CheckBoxStyle = atsskin.CheckBoxStyleType.None
+        Me.SButton2.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton2.Checked = False
-        Me.SButton2.CheckStatus = atsskin.SkinButton.CheckedBackColorsType.Status
+        Me.SButton2.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton2.Cursor = System.Windows.Forms.Cursors.Hand
         Me.SButton2.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.SButton2.DisabledImage = Nothing
@@ -84,7 +84,7 @@ Partial Class fNote
         Me.SButton2.Index = 0
         Me.SButton2.Location = New System.Drawing.Point(244, 284)
         Me.SButton2.Name = "SButton2"
-        Me.SButton2.PixelAlign = atsskin.PixelAlignType.Left
+        Me.SButton2.PixelAlign = atsskin.SkinButton.IMAGEALIGNMENTS.LEFT
         Me.SButton2.Size = New System.Drawing.Size(80, 28)
         Me.SButton2.TabIndex = 11
         Me.SButton2.Text = "SButton2"
@@ -127,7 +127,7 @@ Partial Class fNote
         Me.nametextbox.Properties.AutoHeight = False
         Me.nametextbox.Properties.MaxLength = 100
         Me.nametextbox.Size = New System.Drawing.Size(440, 24)
-        Me.nametextbox.Status = atsskin.SkinTextBox.ColorType.Standard
+        Me.nametextbox.Status = atsskin.SkinTextBox.SkinStatus.NORMAL
         Me.nametextbox.TabIndex = 0
         '
         'fNote

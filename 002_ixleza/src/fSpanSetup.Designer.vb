@@ -54,9 +54,9 @@ Partial Class fSpanSetup
         Me.SButton1.AllowRightClick = False
         Me.SButton1.AllowRightRepeat = False
         Me.SButton1.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CBT_STYLE.CBT_NONE
+        Me.SButton1.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton1.Checked = False
-        Me.SButton1.CheckStatus = atsskin.SkinButton.BS_DEFAULT
+        Me.SButton1.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton1.Cursor = System.Windows.Forms.Cursors.Hand
         Me.SButton1.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.SButton1.DisabledImage = Nothing
@@ -80,9 +80,9 @@ Partial Class fSpanSetup
         Me.SButton2.AllowRightClick = False
         Me.SButton2.AllowRightRepeat = False
         Me.SButton2.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.SButton2.CheckBoxStyle = atsskin.SkinButton.CBT_STYLE.CBT_NONE
+        Me.SButton2.CheckBoxStyle = atsskin.SkinButton.CHECKBOXSTYLES.NONE
         Me.SButton2.Checked = False
-        Me.SButton2.CheckStatus = atsskin.SkinButton.BS_DEFAULT
+        Me.SButton2.CheckStatus = System.Windows.Forms.CheckState.Unchecked
         Me.SButton2.Cursor = System.Windows.Forms.Cursors.Hand
         Me.SButton2.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.SButton2.DisabledImage = Nothing
