@@ -154,7 +154,7 @@ Public Module galvefen
     ''' own commander. Returns "" on success, else the text to show.
     ''' </summary>
     Public Function Login(ByVal address As String, ByVal username As String, ByVal password As String) As String
-        If SynchronizationContext.Current Is Nothing Then SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+        If TypeOf SynchronizationContext.Current IsNot WindowsFormsSynchronizationContext Then SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         Dim hostport As String() = address.Split(":"c)
         Dim context As New MasterAdminContext With {.name = address, .administratorip = hostport(0), .username = username, .plainpassword = password, .hashpassword = HashHelper.MD5Hash(password), .admincommander = New BaseCommander}
         AddHandler context.admincommander.CommandReceived, AddressOf admincommandhandler
@@ -192,9 +192,8 @@ Public Module galvefen
 #Region " Texts and message boxes "
 
     Public Function GetText(ByVal section As String, ByVal id As Integer) As String
-        Dim text As String = ""
-        texts.TryGetValue(section & "|" & Converter.ToString(id), text)
-        Return text
+        Dim text As String = Nothing
+        Return If(texts.TryGetValue(section & "|" & Converter.ToString(id), text), text, "")
     End Function
 
     ''' <summary>
