@@ -27,6 +27,21 @@ Public Module TestSystem
     End Function
 
     ''' <summary>
+    ''' Runs answer on the first shown form of type T, from a timer of the waiting thread (a modal
+    ''' dialog blocks the test until answer closes it).
+    ''' </summary>
+    Public Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
+        Dim watcher As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler watcher.Tick, Sub()
+                                     Dim shown As T = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                     If shown Is Nothing OrElse Not shown.Visible Then Return
+                                     watcher.Dispose()
+                                     answer(shown)
+                                 End Sub
+        watcher.Start()
+    End Sub
+
+    ''' <summary>
     ''' Pumps the window messages (the commanders' events come through them) until done is True or
     ''' five seconds have passed; returns done.
     ''' </summary>

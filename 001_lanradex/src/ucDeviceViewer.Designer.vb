@@ -87,8 +87,8 @@ Partial Class ucDeviceViewer
         Me.autofillimage.Buffered = False
         Me.autofillimage.Cursor = System.Windows.Forms.Cursors.Hand
         Me.autofillimage.Enabled = False
-        Me.autofillimage.Image = Nothing
-        Me.autofillimage.ImageMode = ixleza.SkinImageBox.SkinImageMode.VerticallyStretched
+        Me.autofillimage.SkinImage = Nothing
+        Me.autofillimage.ImageMode = ixleza.SkinImageBox.SkinImageMode.FILL
         Me.autofillimage.ImageRatio = 1.0!
         Me.autofillimage.Location = New System.Drawing.Point(16, 16)
         Me.autofillimage.Name = "autofillimage"

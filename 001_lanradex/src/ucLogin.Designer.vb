@@ -106,8 +106,8 @@ Partial Class ucLogin
         '
         'IcImageBox1
         '
-        Me.IcImageBox1.Image = My.Resources.Resources.user_login
-        Me.IcImageBox1.ImageMode = ixleza.SkinImageBox.SkinImageMode.Adjust
+        Me.IcImageBox1.SkinImage = My.Resources.Resources.user_login
+        Me.IcImageBox1.ImageMode = ixleza.SkinImageBox.SkinImageMode.GROW
         Me.IcImageBox1.ImageRatio = 1.0!
         Me.IcImageBox1.Location = New System.Drawing.Point(4, 0)
         Me.IcImageBox1.Name = "IcImageBox1"

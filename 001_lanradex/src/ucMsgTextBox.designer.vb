@@ -38,8 +38,8 @@ Partial Class ucMsgTextBox
         '
         'IcImageBox1
         '
-        Me.IcImageBox1.Image = Nothing
-        Me.IcImageBox1.ImageMode = ixleza.SkinImageBox.SkinImageMode.Actual
+        Me.IcImageBox1.SkinImage = Nothing
+        Me.IcImageBox1.ImageMode = ixleza.SkinImageBox.SkinImageMode.DEFAULT
         Me.IcImageBox1.ImageRatio = 1.0!
         Me.IcImageBox1.Location = New System.Drawing.Point(0, 0)
         Me.IcImageBox1.Name = "IcImageBox1"

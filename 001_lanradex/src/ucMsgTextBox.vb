@@ -18,16 +18,16 @@ Public Class ucMsgTextBox
             ' place.
             Select Case styleproperty
                 Case messagetypes.clear
-                    IcImageBox1.Image = Nothing
+                    IcImageBox1.SkinImage = Nothing
 
                 Case messagetypes.information
-                    IcImageBox1.Image = My.Resources.message_info
+                    IcImageBox1.SkinImage = My.Resources.message_info
 
                 Case messagetypes.warning
-                    IcImageBox1.Image = My.Resources.message_warning
+                    IcImageBox1.SkinImage = My.Resources.message_warning
 
                 Case messagetypes.critical
-                    IcImageBox1.Image = My.Resources.message_critical
+                    IcImageBox1.SkinImage = My.Resources.message_critical
 
             End Select
         End Set

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The observer main window: the event grid of the logged-in system. Ctrl+F shows or hides its
-''' find panel; a link clicked in an event message opens in a window of its own.
+''' find panel, Enter closes or accepts the selected alarm; a link clicked in an event message opens
+''' in a window of its own.
 ''' </summary>
 Public Class fObserver
     Inherits atsskin.fSkin
@@ -22,6 +23,7 @@ Public Class fObserver
 
     Private Sub fObserver_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.F AndAlso e.Control Then grid.ToggleSearch()
+        If e.KeyCode = Keys.Enter Then grid.CloseAlarm()
     End Sub
 
     Private Sub fObserver_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing

@@ -415,8 +415,9 @@ Namespace XtraEditors
     Public Event SelectedIndexChanged As EventHandler
     Public Event Popup As EventHandler
     Private lastindex As Integer = -1
-    Private popupcore As ToolStripDropDown
+    Private popupcore As Form
     Private WithEvents list As ListBox
+    Private closedat As Date
 
     Protected Overrides Function CreateRepositoryItem() As RepositoryItem
       Return New RepositoryItemComboBox
@@ -484,32 +485,42 @@ Namespace XtraEditors
       DrawArrow(g, buttonbounds, True, If(Enabled, ForeColor, SystemColors.GrayText))
     End Sub
 
+    ''' <summary>
+    ''' Opens the list in a borderless window under the editor (above it where the screen ends);
+    ''' the list takes the keyboard, and the window closes when it loses the activation.
+    ''' </summary>
     Public Sub ShowPopup()
       If IsPopupOpen OrElse Properties.Items.Count = 0 Then Return
-      ClosePopup()
       Dim dropdown As AppearanceObject = Properties.AppearanceDropDown
-      list = New ListBox With {.BorderStyle = System.Windows.Forms.BorderStyle.None, .IntegralHeight = False, .Font = Font}
+      list = New ListBox With {.BorderStyle = System.Windows.Forms.BorderStyle.None, .IntegralHeight = False, .Font = Font, .Dock = DockStyle.Fill}
       list.BackColor = If(dropdown.Options.UseBackColor, dropdown.BackColor, BackColor)
       list.ForeColor = If(dropdown.Options.UseForeColor, dropdown.ForeColor, ForeColor)
-      Dim width As Integer = Width
+      Dim popupwidth As Integer = Width
       For Each item As Object In Properties.Items
         list.Items.Add(item)
-        width = Math.Max(width, TextRenderer.MeasureText(Convert.ToString(item), Font).Width + SystemInformation.VerticalScrollBarWidth + 8)
+        popupwidth = Math.Max(popupwidth, TextRenderer.MeasureText(Convert.ToString(item), Font).Width + SystemInformation.VerticalScrollBarWidth + 8)
       Next
       list.SelectedIndex = SelectedIndex
-      Dim size As New Size(width, Math.Min(Properties.Items.Count, Math.Max(1, Properties.DropDownRows)) * list.ItemHeight + 2)
-      Dim host As New ToolStripControlHost(list) With {.AutoSize = False, .Margin = Padding.Empty, .Padding = Padding.Empty, .Size = size}
-      Dim window As New ToolStripDropDown With {.AutoSize = False, .Padding = Padding.Empty, .Size = size, .DropShadowEnabled = Properties.ShowPopupShadow}
-      window.Items.Add(host)
-      AddHandler window.Resize, Sub() host.Size = window.ClientSize
+      Dim size As New Size(popupwidth, Math.Min(Properties.Items.Count, Math.Max(1, Properties.DropDownRows)) * list.ItemHeight + 2)
+      Dim place As Point = PointToScreen(New Point(0, Height))
+      If place.Y + size.Height > Screen.FromControl(Me).WorkingArea.Bottom Then place.Y -= Height + size.Height
+      Dim window As New Form With {.FormBorderStyle = FormBorderStyle.None, .ShowInTaskbar = False, .StartPosition = FormStartPosition.Manual, .Padding = New Padding(1), .BackColor = SystemColors.ControlDark, .Bounds = New Rectangle(place, size)}
+      window.Controls.Add(list)
+      AddHandler window.Deactivate, Sub() ClosePopup()
       popupcore = window
-      window.Show(Me, New Point(0, Height))
+      window.Show(FindForm())
+      window.Bounds = New Rectangle(place, size)
       list.Focus()
       RaiseEvent Popup(Me, EventArgs.Empty)
     End Sub
 
     Public Sub ClosePopup()
-      If popupcore IsNot Nothing AndAlso popupcore.Visible Then popupcore.Close()
+      If popupcore Is Nothing Then Return
+      Dim window As Form = popupcore
+      popupcore = Nothing
+      closedat = Date.Now
+      window.Close()
+      window.Dispose()
     End Sub
 
     Private Sub choose()
@@ -523,11 +534,17 @@ Namespace XtraEditors
       choose()
     End Sub
 
+    Private Sub list_MouseMove(sender As Object, e As MouseEventArgs) Handles list.MouseMove
+      Dim index As Integer = list.IndexFromPoint(e.Location)
+      If index >= 0 AndAlso index <> list.SelectedIndex Then list.SelectedIndex = index
+    End Sub
+
     Private Sub list_KeyDown(sender As Object, e As KeyEventArgs) Handles list.KeyDown
       If e.KeyCode = Keys.Enter Then
         choose()
-      ElseIf e.KeyCode = Keys.Escape Then
+      ElseIf e.KeyCode = Keys.Escape OrElse e.KeyCode = Keys.Tab Then
         ClosePopup()
+        Focus()
       End If
     End Sub
 
@@ -535,7 +552,8 @@ Namespace XtraEditors
       MyBase.OnMouseDown(e)
       If e.Button <> MouseButtons.Left OrElse [ReadOnly] Then Return
       If buttonbounds.Contains(e.Location) OrElse Properties.TextEditStyle <> TextEditStyles.Standard Then
-        If IsPopupOpen Then ClosePopup() Else ShowPopup()
+        ' A click that has just taken the activation from the list, and so closed it, leaves it closed.
+        If IsPopupOpen Then ClosePopup() Else If (Date.Now - closedat).TotalMilliseconds > 300 Then ShowPopup()
       End If
     End Sub
 
@@ -544,6 +562,9 @@ Namespace XtraEditors
       If e.Handled OrElse [ReadOnly] Then Return
       If e.KeyCode = Keys.F4 OrElse (e.KeyCode = Keys.Down AndAlso e.Alt) Then
         ShowPopup()
+        e.Handled = True
+      ElseIf (e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Up) AndAlso Properties.Items.Count > 0 Then
+        SelectedIndex = Math.Max(0, Math.Min(Properties.Items.Count - 1, SelectedIndex + If(e.KeyCode = Keys.Down, 1, -1)))
         e.Handled = True
       End If
     End Sub
