@@ -94,6 +94,29 @@ Public Class EventTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PresetTextAddedInTheDialogJoinsItsList()
+        LoginAs("admin", "admin")
+        clearevents()
+        Using window As New fObserver
+            server.Server.SendEvent("7|2|Fire door")
+            Assert.True(Pump(Function() rows().Length = 1))
+            Dim items As New List(Of String)
+            WhenShown(Of fCloseAlarm)(Sub(dialog)
+                                          Dim combo = CType(dialog.Controls.Find("SComboBox1", True)(0), DevExpress.XtraEditors.ComboBoxEdit)
+                                          dialog.Controls.Find("TextBox1", True)(0).Text = "Gate left open"
+                                          CType(dialog.Controls.Find("addbutton", True)(0), Button).PerformClick()
+                                          Pump(Function() combo.Properties.Items.Count = 4)
+                                          items.AddRange(combo.Properties.Items.Cast(Of Object).Select(Function(item) item.ToString))
+                                          items.Add(combo.Text)
+                                          CType(dialog.Controls.Find("SButton2", True)(0), Button).PerformClick()
+                                      End Sub)
+            galvefen.observergrid.CloseAlarm()
+            Assert.Equal({"--- Preset texts ---", "1 - False alarm", "2 - Checked on site", "3 - Gate left open", "3 - Gate left open"}, items)
+            Assert.Equal(2, rows()(0).status)
+        End Using
+    End Sub
+
     Private Shared Function context(ByVal userinternalid As Long) As MasterAdminContext
         Dim result As New MasterAdminContext With {.userinternalid2 = userinternalid}
         Dim user As MainAdministratorDataSet.USERSRow = result.admindataset.USERS.NewUSERSRow

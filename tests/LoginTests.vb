@@ -7,7 +7,7 @@ Public Class LoginTests
         Assert.Equal("Demo system", context.administratorservername)
         Assert.Equal(0, context.systemversion.CompareTo(New atscommon.PlatformVersion(5, 2, 0)))
         Assert.True(context.security.GetCommonPermission(atscommon.SecurityCommon.CommonPermissions.AlarmProtocol))
-        Assert.Equal(2, context.admindataset.EVENTTEXT.Count)
+        Assert.Equal("False alarm", context.admindataset.EVENTTEXT.Select("id=1")(0).description)
         Assert.Equal(New Short() {1, 2}, context.serverids)
         Assert.True(context.servers(0).online)
         Assert.True(context.servercommanders(1).IsConnected)
