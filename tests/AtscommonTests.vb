@@ -59,12 +59,12 @@ Public Class AtscommonTests
 
         Dim loaded As New MainServerDataSet
         loaded.ReadXml(xml, XmlReadMode.ReadSchema)
-        Dim rows As MainServerDataSet.DEVICESRow() = loaded.DEVICES.Select("id>0", "id DESC")
+        Dim rows As MainServerDataSet.DEVICESRow() = loaded.DEVICES.Select("", "id DESC")
         Assert.Equal({5, 3}, rows.Select(Function(r) r.id))
         Assert.Equal("", rows(0).name)
         Assert.Equal("cam3", rows(1).name)
         Assert.Equal(0, rows(1).ptz)
-        Assert.IsType(Of MainServerDataSet.DEVICESRow)(CType(loaded.DEVICES, DataTable).Select("id=3")(0))
+        Assert.IsType(Of MainServerDataSet.DEVICESRow)(CType(loaded.DEVICES, DataTable).Select()(1))
         Assert.Equal(2, Enumerable.Count(loaded.DEVICES, Function(r) r.geolevel = 0))
 
         Dim users As New MainAdministratorDataSet

@@ -7,11 +7,11 @@ Public Class LoginTests
         Assert.Equal("Demo system", context.administratorservername)
         Assert.Equal(0, context.systemversion.CompareTo(New atscommon.PlatformVersion(5, 2, 0)))
         Assert.True(context.security.GetCommonPermission(atscommon.SecurityCommon.CommonPermissions.AlarmProtocol))
-        Assert.Equal("False alarm", context.admindataset.EVENTTEXT.Select("id=1")(0).description)
+        Assert.Equal("False alarm", context.admindataset.EVENTTEXT.Select().First(Function(row) row.id = 1).description)
         Assert.Equal(New Short() {1, 2}, context.serverids)
         Assert.True(context.servers(0).online)
         Assert.True(context.servercommanders(1).IsConnected)
-        Assert.Equal("Entrance", context.servers(0).serverdataset.DEVICES.Select("id=1")(0).name)
+        Assert.Equal("Entrance", context.servers(0).serverdataset.DEVICES.Select().First(Function(row) row.id = 1).name)
     End Sub
 
     <Fact>
