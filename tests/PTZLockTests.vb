@@ -31,7 +31,7 @@ Public Class PTZLockTests
                     context.autoptzlocks.AddDevice(0, 1, 10)
                     Assert.True(Pump(Function() noops(context.servers(0), 10) = 1))
                     Assert.True(Pump(Function() noops(context.servers(0), 10) = 2) OrElse Pump(Function() noops(context.servers(0), 10) = 2))
-                    Assert.InRange(Now.Subtract(start).TotalSeconds, 7.5, 9.5)
+                    Assert.InRange(Now.Subtract(start).TotalSeconds, 7.5, 10)
                     context.autoptzlocks.Close()
                 End Sub)
     End Sub

@@ -25,16 +25,16 @@ Public Class cGridHelper(Of rowtype As DataRow)
     view.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
     view.OptionsView.ShowVerticalLines = DevExpress.Utils.DefaultBoolean.False
     view.OptionsView.EnableAppearanceEvenRow = True
-    view.Appearance.EvenRow.BackColor = atsskin.mMaster.KNOWNCOLORS.SKINFACEPRESSCOLOR
+    view.Appearance.EvenRow.BackColor = atsskin.Skin.KNOWNCOLORS.SKINFACEPRESSCOLOR
 
     ' Limits are multiplied in place, so a view should get only one helper. A limit of 0 means
     ' no limit and is left as is.
     For i = 0 To view.Columns.Count - 1
       If view.Columns(i).MinWidth > 0 Then
-        view.Columns(i).MinWidth = view.Columns(i).MinWidth * atsskin.mMaster.monitordpixfactor
+        view.Columns(i).MinWidth = view.Columns(i).MinWidth * atsskin.Skin.monitordpixfactor
       End If
       If view.Columns(i).MaxWidth > 0 Then
-        view.Columns(i).MaxWidth = view.Columns(i).MaxWidth * atsskin.mMaster.monitordpixfactor
+        view.Columns(i).MaxWidth = view.Columns(i).MaxWidth * atsskin.Skin.monitordpixfactor
       End If
     Next
   End Sub
@@ -105,12 +105,12 @@ Public Class cGridHelper(Of rowtype As DataRow)
       Return
     End If
 
-    e.Cache.FillRectangle(atsskin.mMaster.skinfacecheckbrush, e.Bounds)
+    e.Cache.FillRectangle(atsskin.Skin.skinfacecheckbrush, e.Bounds)
 
     ' Draws a separator one scaled pixel wide, just left of the header. At factor 2 it is 2 px
     ' wide and starts 2 px left.
-    Dim sepbounds As New Rectangle(e.Bounds.X - CInt(1 * atsskin.mMaster.monitordpixfactor), e.Bounds.Y, 1 * atsskin.mMaster.monitordpixfactor, e.Bounds.Height)
-    e.Cache.FillRectangle(atsskin.mMaster.skinfacedarkbrush, sepbounds)
+    Dim sepbounds As New Rectangle(e.Bounds.X - CInt(1 * atsskin.Skin.monitordpixfactor), e.Bounds.Y, 1 * atsskin.Skin.monitordpixfactor, e.Bounds.Height)
+    e.Cache.FillRectangle(atsskin.Skin.skinfacedarkbrush, sepbounds)
     e.Appearance.DrawString(e.Cache, e.Info.Caption, e.Info.CaptionRect)
 
     For Each elementinfo As DevExpress.Utils.Drawing.DrawElementInfo In e.Info.InnerElements

@@ -21,15 +21,15 @@ Public Class cServer
     Public hasdataactual As Boolean
     Public hasdataonce As Boolean
     Public forcedrestart As Boolean
-    Public serverdataset As New atscommon.cServerDataSet
+    Public serverdataset As New atscommon.MainServerDataSet
     Public drives As New List(Of cDrive)
     Public recordingstates As New Dictionary(Of Short, Integer)
     Public liveexlocks As New Dictionary(Of Short, HashSet(Of Integer))
     Public ptzlocks As New Dictionary(Of Short, Long)
     Public WithEvents serverwatchdog As Windows.Forms.Timer
-    Public timezoneinfo As atscommon.cTimeZoneInfo
+    Public timezoneinfo As atscommon.TimeZoneInfo
     Public eventlastid As Long
-    Public cudacaps() As atscommon.cGPUCaps
+    Public cudacaps() As atscommon.GPUCaps
     Public counterdomopened As Boolean
     Public counterdomdictionary As New Dictionary(Of String, String)
 
