@@ -70,7 +70,7 @@ Public Class SecurityTests
         Dim context As MasterAdminContext = LoginAs("admin", "admin")
         Dim security As ClientSecurity = context.security
         context.admindataset.USERGROUP.Rows.Add(7, 5007L, 2)
-        context.admindataset.USERS.Select("id=1")(0).groupid = 7
+        context.admindataset.USERS.Select().First(Function(row) row.id = 1).groupid = 7
         Assert.Equal(7, security.GetMyGroupRow().id)
         Assert.False(security.GetCameraPermission(1, 1, CameraPermissions.restricted_fisheye_1))
         Assert.True(security.GetCameraPermission(1, 1, CameraPermissions.restricted_fisheye_0))
@@ -91,11 +91,11 @@ Public Class SecurityTests
         context.servers(0).hasdataonce = False
         Assert.Equal("0", security.GetRestrictionString(0))
 
-        context.admindataset.USERS.Select("id=1")(0).dynamicgroupids = "4,7"
+        context.admindataset.USERS.Select().First(Function(row) row.id = 1).dynamicgroupids = "4,7"
         Assert.Null(security.GetMyGroupRow())
         context.dynamicgroupid = 7
         Assert.Equal(7, security.GetMyGroupRow().id)
-        context.admindataset.USERS.Select("id=2")(0).dynamicgroupids = "7"
+        context.admindataset.USERS.Select().First(Function(row) row.id = 2).dynamicgroupids = "7"
         Assert.Null(security.GetMyGroupRow(2))
     End Sub
 End Class
