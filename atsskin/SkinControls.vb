@@ -8,7 +8,8 @@ Public Class SkinUserControl
 
     Public Sub New()
         SetStyle(ControlStyles.OptimizedDoubleBuffer Or ControlStyles.AllPaintingInWmPaint, True)
-        BackColor = KNOWNCOLORS.SKINFACEDARKCOLOR
+        ' Not through an override: a derived control's BackColor may reach its own designer fields.
+        MyClass.BackColor = KNOWNCOLORS.SKINFACEDARKCOLOR
         ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
     End Sub
 

@@ -32,6 +32,8 @@ Public Class fSkin
     Private dragstart As Point
     Private dragbounds As Rectangle
     Private tooltips As New Dictionary(Of Integer, ToolTipLeft)
+    Private innerpanel As Panel
+    Private designedsize As Size
 
     Private Const DRAGMOVE As Integer = 1, DRAGWIDTH As Integer = 2, DRAGHEIGHT As Integer = 4
 
@@ -78,27 +80,50 @@ Public Class fSkin
 
     ''' <summary>
     ''' Scales the designed form by the monitor factors, removes the system frame and puts the
-    ''' skin borders around the designed client area, keeping every control's place in it.
+    ''' skin borders around the designed client area. The controls move into an inner panel that
+    ''' fills that area, so their Left and Top stay as designed; controls added later go there too.
     ''' </summary>
     Public Sub afterinitialize()
         SuspendLayout()
         If monitordpixfactor <> 1.0F OrElse monitordpiyfactor <> 1.0F Then Scale(New SizeF(monitordpixfactor, monitordpiyfactor))
-        Dim inner As Size = ClientSize
-        Dim anchors As New Dictionary(Of Control, AnchorStyles)
-        For Each c As Control In Controls
-            If c.Dock = DockStyle.None Then
-                anchors(c) = c.Anchor
-                c.Anchor = AnchorStyles.Top Or AnchorStyles.Left
-                c.Location = New Point(c.Left + drawskinsideborder, c.Top + drawskintopborder)
-            End If
-        Next
+        Dim inner As Size = If(designedsize.IsEmpty, MyBase.ClientSize, New Size(CInt(designedsize.Width * monitordpixfactor), CInt(designedsize.Height * monitordpiyfactor)))
         FormBorderStyle = FormBorderStyle.None
         Padding = New Padding(drawskinsideborder, drawskintopborder, drawskinsideborder, drawskinbottomborder)
-        ClientSize = New Size(inner.Width + 2 * drawskinsideborder, inner.Height + drawskintopborder + drawskinbottomborder)
-        For Each pair As KeyValuePair(Of Control, AnchorStyles) In anchors
-            pair.Key.Anchor = pair.Value
+        ' Without a frame the size is the client size; a MinimumSize may still make it larger.
+        Size = New Size(inner.Width + 2 * drawskinsideborder, inner.Height + drawskintopborder + drawskinbottomborder)
+        Dim panel As New Panel With {.Bounds = New Rectangle(drawskinsideborder, drawskintopborder, inner.Width, inner.Height)}
+        Dim children(Controls.Count - 1) As Control
+        Controls.CopyTo(children, 0)
+        For Each c As Control In children
+            panel.Controls.Add(c)
         Next
+        panel.Size = New Size(Width - 2 * drawskinsideborder, Height - drawskintopborder - drawskinbottomborder)
+        Controls.Add(panel)
+        panel.Dock = DockStyle.Fill
+        innerpanel = panel
         ResumeLayout()
+    End Sub
+
+    ''' <summary>
+    ''' The designed client area: once afterinitialize has run, the form without the skin borders.
+    ''' </summary>
+    Public Shadows Property ClientSize As Size
+        Get
+            Return If(innerpanel Is Nothing, MyBase.ClientSize, innerpanel.Size)
+        End Get
+        Set(value As Size)
+            If innerpanel IsNot Nothing Then
+                Size = New Size(value.Width + 2 * drawskinsideborder, value.Height + drawskintopborder + drawskinbottomborder)
+                Return
+            End If
+            designedsize = value
+            MyBase.ClientSize = value
+        End Set
+    End Property
+
+    Protected Overrides Sub OnControlAdded(e As ControlEventArgs)
+        MyBase.OnControlAdded(e)
+        If innerpanel IsNot Nothing AndAlso e.Control IsNot innerpanel Then innerpanel.Controls.Add(e.Control)
     End Sub
 
     Protected Overrides Sub OnShown(e As EventArgs)

@@ -19,9 +19,9 @@ Public Class fExample
     Private WithEvents frame As New OverRectangle(atsskin.Skin.KNOWNCOLORS.SKINSELECTCOLORMODERNHIGH, True)
     Private WithEvents viewer As New ucDeviceViewer With {.Location = New Point(520, 8), .SelectionMode = 2, .EnableAutoFill = True}
     Private chart As New ucDynamicLineChart With {.Location = New Point(520, 132), .MinValue = -20, .MaxValue = 20}
-    Private scroller As New CoreScrollPanel With {.Location = New Point(940, 8), .Size = New Size(340, 190), .AutoScroll = True}
-    Private disks As New ucDiskExplorer With {.Size = New Size(600, 170)}
-    Private panel As New CoreFixPanel With {.Location = New Point(940, 212), .Size = New Size(340, 132), .RoundedCorners = 1, .BackColor = atsskin.Skin.KNOWNCOLORS.SKINFACEDARKERCOLOR}
+    Private disks As New ucDiskExplorer With {.Location = New Point(940, 8), .Size = New Size(340, 190)}
+    Private scroller As New CoreScrollPanel With {.Location = New Point(940, 212), .Size = New Size(340, 132), .AutoScroll = True}
+    Private panel As New CoreFixPanel With {.Size = New Size(480, 112), .RoundedCorners = 1, .BackColor = atsskin.Skin.KNOWNCOLORS.SKINFACEDARKERCOLOR}
     Private selection As New SelectionRectangle(2, atsskin.Skin.KNOWNCOLORS.SKINSELECTCOLORMODERNHIGH)
     Private WithEvents scheduler As New ucScheduler With {.Location = New Point(8, 356)}
 
@@ -35,15 +35,16 @@ Public Class fExample
 
     Public Sub New()
         Name = "fExample"
-        ClientSize = New Size(1288, 604)
-        Controls.AddRange({login, ptz, presets, outputs, message, caption, drawtext, drawing, viewer, chart, scroller, panel, scheduler})
-        scroller.Controls.Add(disks)
+        ClientSize = New Size(1288, 704)
+        Controls.AddRange({login, ptz, presets, outputs, message, caption, drawtext, drawing, viewer, chart, disks, scroller, scheduler})
+        scroller.Controls.Add(panel)
         For Each text As String In {"Mo", "Tu", "We", "Th", "Fr", "Sa", "Su"}
-            panel.Controls.Add(New Label With {.Text = text, .Size = New Size(32, 24), .Location = New Point(16 + 44 * panel.Controls.Count, 40), .TextAlign = ContentAlignment.MiddleCenter})
+            panel.Controls.Add(New Label With {.Text = text, .Size = New Size(32, 24), .Location = New Point(16 + 64 * panel.Controls.Count, 40), .TextAlign = ContentAlignment.MiddleCenter})
             AddHandler panel.Controls(panel.Controls.Count - 1).Click, Sub(sender, e) selection.SelectControl(CType(sender, Control), 2)
         Next
         afterinitialize()
         SkinText = "lanradex example"
+        Text = SkinText
         login.LoadTexts()
         login.LoadHistory(New List(Of String) From {galvefen.atslocal.administrator})
         disks.LoadTexts()
@@ -53,7 +54,10 @@ Public Class fExample
         frame.Visible = True
         frame.SetRectangle(New Rectangle(50, 40, 40, 45))
         selection.AddToContainer(panel)
+        selection.SelectControl(panel.Controls(0), 2)
         scheduler.Setup({"Mo", "Tu", "We", "Th", "Fr", "Sa", "Su"}, {New List(Of String) From {"Off"}, New List(Of String) From {"Motion"}, New List(Of String) From {"Always"}}, scheduler.COLORSCHEME1, False)
+        scheduler.Clear()
+        scheduler.EnableScheduler(True)
         chart.Run(200)
         chart.TresholdValue = 0
     End Sub
@@ -90,6 +94,8 @@ Public Class fExample
     End Sub
 
     Private Sub fExample_Shown(sender As atsskin.fSkin) Handles MyBase.Shown
+        ' The legend under the grid is anchored to the bottom; it follows the height once the handles exist.
+        scheduler.Height = 340
         If galvefen.maincontext IsNot Nothing Then feed()
     End Sub
 

@@ -9,7 +9,7 @@ Public Class icDrawText
     Private Const SPACERX As Integer = 10
     'Private variables
     Private fontproperty As Font
-    Private textproperty As String
+    Private textproperty As String = ""
     Private textalignproperty As ContentAlignment
     Private _ConformWidth As Boolean
 

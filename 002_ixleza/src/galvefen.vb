@@ -198,14 +198,15 @@ Public Module galvefen
 
     ''' <summary>
     ''' Fills the texts a form's designer marks in AccessibleDescription ("text|n", "tip|n",
-    ''' "combo|n" with items split by "|") and a SkinText of "prefix|n", from the form's section.
+    ''' "combo|n" with items split by "|") and a SkinText or SkinTextCenter of "prefix|n", from the
+    ''' form's section.
     ''' </summary>
     Public Sub LoadTexts(ByVal form As Control)
         Dim section As String = form.Name
         Dim skinform = TryCast(form, atsskin.fSkin)
-        If skinform IsNot Nothing AndAlso skinform.SkinText IsNot Nothing AndAlso skinform.SkinText.Contains("|") Then
-            Dim parts As String() = skinform.SkinText.Split("|"c)
-            skinform.SkinText = parts(0) & GetText(section, Converter.ToInteger(parts(1), True))
+        If skinform IsNot Nothing Then
+            skinform.SkinText = skintext(section, skinform.SkinText)
+            skinform.SkinTextCenter = skintext(section, skinform.SkinTextCenter)
         End If
         Dim tips As ToolTip = Nothing
         Dim pending As New Stack(Of Control)({form})
@@ -234,6 +235,12 @@ Public Module galvefen
             End Select
         End While
     End Sub
+
+    Private Function skintext(ByVal section As String, ByVal text As String) As String
+        If Not text.Contains("|") Then Return text
+        Dim parts As String() = text.Split("|"c)
+        Return parts(0) & GetText(section, Converter.ToInteger(parts(1), True))
+    End Function
 
     Public Function MessageBox(ByVal owner As Form, ByVal prompt As Object, ByVal style As MsgBoxStyle, ByVal title As Object, Optional ByVal autoresult As MsgBoxResult = 0) As MsgBoxResult
         Return MsgBox2(owner, prompt, style, title, autoresult, False)

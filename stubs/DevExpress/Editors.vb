@@ -102,6 +102,7 @@ Namespace XtraEditors
     Public Overrides Property ForeColor As Color
       Get
         If propertiescore Is Nothing Then Return MyBase.ForeColor
+        If Not Enabled Then Return SystemColors.GrayText
         If propertiescore.ReadOnly AndAlso propertiescore.AppearanceReadOnly.Options.UseForeColor Then Return propertiescore.AppearanceReadOnly.ForeColor
         Return If(propertiescore.Appearance.Options.UseForeColor, propertiescore.Appearance.ForeColor, SystemColors.WindowText)
       End Get
@@ -315,6 +316,11 @@ Namespace XtraEditors
     Protected Overrides Sub OnFontChanged(e As EventArgs)
       MyBase.OnFontChanged(e)
       PerformLayout()
+    End Sub
+
+    Protected Overrides Sub OnEnabledChanged(e As EventArgs)
+      MyBase.OnEnabledChanged(e)
+      OnPropertiesChanged()
     End Sub
 
     Private Sub box_TextChanged(sender As Object, e As EventArgs) Handles box.TextChanged
