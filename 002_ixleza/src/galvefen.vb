@@ -371,6 +371,10 @@ Public Module galvefen
             Case "server info"
                 Dim server As New CameraServer(context) With {.id = Converter.ToShort(command(2), True), .name = command(3), .lanaddress = command(4), .wanport = Converter.ToInteger(command(5), True), .profile = command(6), .backup = command(7) = "1"}
                 server.serverdataset.ReadXml(New StringReader(command(8)), XmlReadMode.IgnoreSchema)
+                For Each drive As String In StringHelper.SafeSplit(1, command(9))
+                    Dim parts As String() = StringHelper.SafeSplit(0, drive)
+                    If parts.Length = 3 Then server.drives.Add(New cDrive With {.letter = parts(0), .total = Converter.ToLong(parts(1), True), .free = Converter.ToLong(parts(2), True)})
+                Next
                 server.hasdataonce = True
                 server.RefreshSourceStore()
                 context.servers(server.id - 1) = server
