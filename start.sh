@@ -4,6 +4,6 @@
 cd "$(dirname "$0")"
 if [ "$1" = "example" ]; then shift; target=001_lanradex/example/example.vbproj; exe=001_lanradex/example/bin/Debug/net48/example.exe
 else target=002_ixleza/src/ixleza.vbproj; exe=002_ixleza/src/bin/Debug/net48/ixleza.exe; fi
-dotnet build -v q -clp:ErrorsOnly "$target" && dotnet build -v q -clp:ErrorsOnly stubs/server/server.vbproj || exit 1
+dotnet build -v q -nologo -clp:"ErrorsOnly;NoSummary" "$target" && dotnet build -v q -nologo -clp:"ErrorsOnly;NoSummary" stubs/server/server.vbproj || exit 1
 (sleep 2; mono "$exe" "$@") &
 cd stubs/server/bin/Debug/net48 && exec mono server.exe
