@@ -165,7 +165,7 @@ Public Module Server
                 send(client, "admin", "data", admindata.GetXml)
                 For Each row As DataRow In system.Tables("SERVERS").Rows
                     Dim id As String = CStr(row("id"))
-                    send(client, "server", "info", id, CStr(row("name")), "127.0.0.1", Converter.ToString(serverports(id)), CStr(row("profile")), CStr(row("backup")), serverdata(id), CStr(row("drives")))
+                    send(client, "server", "info", id, CStr(row("name")), CStr(row("address")), Converter.ToString(serverports(id)), CStr(row("profile")), CStr(row("backup")), serverdata(id), CStr(row("drives")))
                 Next
                 For Each alarm As String() In alarms.Values
                     send(client, alarm)
