@@ -285,9 +285,10 @@ Public Module galvefen
     End Function
 
     ''' <summary>
-    ''' "id - name" of the device of a device event source, the object id of an external one.
+    ''' "id - name" of the device of a device event source (devicename, if given, instead of the one
+    ''' in the server's data), the object id of an external one, else fallback.
     ''' </summary>
-    Public Function GetEventDeviceText(ByVal context As MasterAdminContext, ByVal eventsourceid As Integer, ByVal devicename As String, ByVal servername As String) As String
+    Public Function GetEventDeviceText(ByVal context As MasterAdminContext, ByVal eventsourceid As Integer, ByVal devicename As String, ByVal fallback As String) As String
         Dim device, unit As Short
         Dim source As DEVICESOURCE
         Dim objectid, elementid As Integer
@@ -304,7 +305,7 @@ Public Module galvefen
             CommonShared.ParseExternalEventSource(eventsourceid, objectid, elementid)
             Return Converter.ToString(objectid)
         End If
-        Return devicename
+        Return fallback
     End Function
 
     ''' <summary>
