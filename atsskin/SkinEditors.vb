@@ -233,17 +233,7 @@ Public Class SkinTreeList
     Public Property TextPadding As Integer
 
     Public Sub New()
-        Appearance.Empty.BackColor = KNOWNCOLORS.SKINFACEPRESSCOLOR
-        Appearance.Row.BackColor = KNOWNCOLORS.SKINFACEPRESSCOLOR
-        Appearance.Row.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.FocusedRow.BackColor = KNOWNCOLORS.SKINSELECTCOLORMODERN
-        Appearance.FocusedRow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.SelectedRow.BackColor = KNOWNCOLORS.SKINSELECTCOLORMODERN
-        Appearance.SelectedRow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.HideSelectionRow.BackColor = KNOWNCOLORS.SKINFACECHECKCOLOR
-        Appearance.HideSelectionRow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.HeaderPanel.BackColor = KNOWNCOLORS.SKINFACEDARKERCOLOR
-        Appearance.HeaderPanel.ForeColor = KNOWNCOLORS.SKINTEXTLOWCOLOR
+        skinrows(Appearance.Empty, Appearance.Row, Appearance.FocusedRow, Appearance.SelectedRow, Appearance.HideSelectionRow, Appearance.HeaderPanel)
     End Sub
 
     Public Property ShowCheckBoxes As Boolean
@@ -263,19 +253,26 @@ Public Class SkinGridView
     Inherits DevExpress.XtraGrid.Views.Grid.GridView
 
     Public Sub New()
-        Appearance.Empty.BackColor = KNOWNCOLORS.SKINFACEPRESSCOLOR
-        Appearance.Row.BackColor = KNOWNCOLORS.SKINFACEPRESSCOLOR
-        Appearance.Row.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.FocusedRow.BackColor = KNOWNCOLORS.SKINSELECTCOLORMODERN
-        Appearance.FocusedRow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.SelectedRow.BackColor = KNOWNCOLORS.SKINSELECTCOLORMODERN
-        Appearance.SelectedRow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.HideSelectionRow.BackColor = KNOWNCOLORS.SKINFACECHECKCOLOR
-        Appearance.HideSelectionRow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
-        Appearance.HeaderPanel.BackColor = KNOWNCOLORS.SKINFACEDARKERCOLOR
-        Appearance.HeaderPanel.ForeColor = KNOWNCOLORS.SKINTEXTLOWCOLOR
+        skinrows(Appearance.Empty, Appearance.Row, Appearance.FocusedRow, Appearance.SelectedRow, Appearance.HideSelectionRow, Appearance.HeaderPanel)
         Appearance.HorzLine.BackColor = KNOWNCOLORS.SKINFACEDARKERCOLOR
         Appearance.VertLine.BackColor = KNOWNCOLORS.SKINFACEDARKERCOLOR
     End Sub
 
 End Class
+
+Partial Public Module Skin
+    ''' <summary>Row and header colours of the skinned tree and grid.</summary>
+    Friend Sub skinrows(empty As DevExpress.Utils.AppearanceObject, row As DevExpress.Utils.AppearanceObject, focusedrow As DevExpress.Utils.AppearanceObject, selectedrow As DevExpress.Utils.AppearanceObject, hideselectionrow As DevExpress.Utils.AppearanceObject, headerpanel As DevExpress.Utils.AppearanceObject)
+        empty.BackColor = KNOWNCOLORS.SKINFACEPRESSCOLOR
+        row.BackColor = KNOWNCOLORS.SKINFACEPRESSCOLOR
+        row.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
+        focusedrow.BackColor = KNOWNCOLORS.SKINSELECTCOLORMODERN
+        focusedrow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
+        selectedrow.BackColor = KNOWNCOLORS.SKINSELECTCOLORMODERN
+        selectedrow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
+        hideselectionrow.BackColor = KNOWNCOLORS.SKINFACECHECKCOLOR
+        hideselectionrow.ForeColor = KNOWNCOLORS.SKINTEXTCOLOR
+        headerpanel.BackColor = KNOWNCOLORS.SKINFACEDARKERCOLOR
+        headerpanel.ForeColor = KNOWNCOLORS.SKINTEXTLOWCOLOR
+    End Sub
+End Module

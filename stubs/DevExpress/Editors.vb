@@ -230,6 +230,15 @@ Namespace XtraEditors
       End Get
     End Property
 
+    ''' <summary>
+    ''' Where the buttons at the right edge are drawn and clicked.
+    ''' </summary>
+    Protected ReadOnly Property buttonbounds As Rectangle
+      Get
+        Return New Rectangle(ClientSize.Width - BorderWidth - ButtonsWidth, BorderWidth, ButtonsWidth, ClientSize.Height - 2 * BorderWidth)
+      End Get
+    End Property
+
     Protected Sub ShowText(editing As Boolean)
       settingtext = True
       box.Text = FormatValue(EditValue, editing)
@@ -481,12 +490,6 @@ Namespace XtraEditors
       End Get
     End Property
 
-    Private ReadOnly Property buttonbounds As Rectangle
-      Get
-        Return New Rectangle(ClientSize.Width - BorderWidth - ButtonsWidth, BorderWidth, ButtonsWidth, ClientSize.Height - 2 * BorderWidth)
-      End Get
-    End Property
-
     Protected Overrides Sub DrawButtons(g As Graphics)
       DrawArrow(g, buttonbounds, True, If(Enabled, ForeColor, SystemColors.GrayText))
     End Sub
@@ -621,12 +624,6 @@ Namespace XtraEditors
     Protected Overrides ReadOnly Property ButtonsWidth As Integer
       Get
         Return Math.Min(18, ClientSize.Height)
-      End Get
-    End Property
-
-    Private ReadOnly Property buttonbounds As Rectangle
-      Get
-        Return New Rectangle(ClientSize.Width - BorderWidth - ButtonsWidth, BorderWidth, ButtonsWidth, ClientSize.Height - 2 * BorderWidth)
       End Get
     End Property
 
