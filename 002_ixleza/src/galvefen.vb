@@ -336,11 +336,15 @@ Public Module galvefen
             .stoptime = Date.Parse(fields(start + 8), Globalization.CultureInfo.InvariantCulture), .name1 = fields(start + 9), .name2 = fields(start + 10), .name3 = fields(start + 11), .accept = fields(start + 12)}
     End Function
 
+    Private Function contextof(ByVal commander As BaseCommander) As MasterAdminContext
+        Return GetAdminContextList().Find(Function(context) context.admincommander Is commander)
+    End Function
+
     ''' <summary>
     ''' Hands each message of the administration server to the code that exists for it.
     ''' </summary>
     Private Sub admincommandhandler(ByVal sender As BaseCommander, ByVal command As String())
-        Dim context As MasterAdminContext = GetAdminContextList().Find(Function(c) c.admincommander Is sender)
+        Dim context As MasterAdminContext = contextof(sender)
         If context Is Nothing OrElse command.Length < 2 Then Return
         Select Case command(0) & " " & command(1)
             Case "user login"
@@ -385,6 +389,7 @@ Public Module galvefen
             Case "eventex open"
                 Dim item As MainEvent = readevent(command, 2)
                 eventmaindictionary(item.eventid) = item
+            Case "eventex openend"
                 eventmanager.RefreshEvents()
             Case "eventex new"
                 Dim item As MainEvent = readevent(command, 2)
@@ -433,7 +438,7 @@ Public Module galvefen
     End Sub
 
     Private Sub admindisconnectedhandler(ByVal sender As BaseCommander)
-        Dim context As MasterAdminContext = GetAdminContextList().Find(Function(c) c.admincommander Is sender)
+        Dim context As MasterAdminContext = contextof(sender)
         If context Is Nothing Then Return
         context.adminisonline = False
         For Each open As fDualLogin In Application.OpenForms.OfType(Of fDualLogin).ToArray

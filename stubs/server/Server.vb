@@ -5,7 +5,8 @@
 ' logged-in client:
 '   eventsourceid|significancy|message[|extendedhandling[|data[|streamid[|name1[|name2[|name3]]]]]]
 '   action|devicetext|sourcetext|significancy|message[|data]
-' Significancy 0 ends the last event of that source, 1 is general, 2 an alarm.
+' Significancy 0 ends the last event of that source, 1 is general, 2 an alarm. The open alarms are
+' sent again every minute, each as "eventex open", then "eventex openend".
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -170,6 +171,7 @@ Public Module Server
                 For Each alarm As String() In alarms.Values
                     send(client, alarm)
                 Next
+                send(client, "eventex", "openend")
                 send(client, "user", "ready")
                 clients.Add(client)
             Case "eventex close"
@@ -260,6 +262,7 @@ Public Module Server
                 For Each alarm As String() In alarms.Values
                     broadcast(alarm)
                 Next
+                broadcast("eventex", "openend")
             End SyncLock
         End While
     End Sub
