@@ -22,7 +22,7 @@ Public Class DialogServersTests
                                        Press(shown, "SButton1")
                                    End Sub)
             Assert.Equal(DialogResult.OK, dialog.ShowDialog())
-            Assert.Equal({galvefen.GetText("fServers", 9), context.name}, systems)
+            Assert.Equal({galvefen.GetText("fServers", 9)}, systems)
             Assert.Equal({"1 - Recorder 1", "2 - Recorder 2"}, names)
             Assert.Equal(CShort(2), focused)
             Assert.Equal({True, False}, checks)

@@ -271,9 +271,19 @@ Public Module galvefen
         Return GetAdminContextList().Find(Function(context) context.internalid = internalid)
     End Function
 
+    ''' <summary>
+    ''' The further systems, without maincontext; the program logs in to none of them.
+    ''' </summary>
     Public Function GetAdminContextList() As List(Of MasterAdminContext)
-        Dim list As New List(Of MasterAdminContext)
-        If maincontext IsNot Nothing Then list.Add(maincontext)
+        Return New List(Of MasterAdminContext)
+    End Function
+
+    ''' <summary>
+    ''' maincontext, if logged in, and the further systems.
+    ''' </summary>
+    Private Function allcontexts() As List(Of MasterAdminContext)
+        Dim list As List(Of MasterAdminContext) = GetAdminContextList()
+        If maincontext IsNot Nothing Then list.Insert(0, maincontext)
         Return list
     End Function
 
@@ -337,7 +347,7 @@ Public Module galvefen
     End Function
 
     Private Function contextof(ByVal commander As BaseCommander) As MasterAdminContext
-        Return GetAdminContextList().Find(Function(context) context.admincommander Is commander)
+        Return allcontexts().Find(Function(context) context.admincommander Is commander)
     End Function
 
     ''' <summary>
@@ -447,7 +457,7 @@ Public Module galvefen
     End Sub
 
     Private Sub serverdisconnectedhandler(ByVal sender As BaseCommander)
-        For Each context As MasterAdminContext In GetAdminContextList()
+        For Each context As MasterAdminContext In allcontexts()
             Dim index As Integer = Array.IndexOf(context.servercommanders, sender)
             If index > -1 AndAlso context.servers(index) IsNot Nothing Then context.servers(index).online = False
         Next
