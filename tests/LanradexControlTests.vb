@@ -230,9 +230,16 @@ Public Class LanradexControlTests
                 Assert.Equal(atsskin.Skin.KNOWNCOLORS.SKINSELECTCOLORMODERN.ToArgb, bitmap.GetPixel(10, 73).ToArgb)
                 Assert.Equal(atsskin.Skin.KNOWNCOLORS.SKINFACEDARKERCOLOR.ToArgb, bitmap.GetPixel(10, 50).ToArgb)
             End Using
+            ' Height 50 leaves 42 pixels: value 50 is drawn at y 25.
+            chart.Height = 50
+            started = Now
+            Pump(Function() (Now - started).TotalMilliseconds > 500)
+            Using bitmap As Bitmap = Pixels(chart)
+                Assert.Equal(atsskin.Skin.KNOWNCOLORS.SKINTEXTCOLOR.ToArgb, bitmap.GetPixel(197, 25).ToArgb)
+            End Using
             chart.Close()
             Using bitmap As Bitmap = Pixels(chart)
-                Assert.Equal(atsskin.Skin.KNOWNCOLORS.SKINFACEDARKERCOLOR.ToArgb, bitmap.GetPixel(197, 50).ToArgb)
+                Assert.Equal(atsskin.Skin.KNOWNCOLORS.SKINFACEDARKERCOLOR.ToArgb, bitmap.GetPixel(197, 25).ToArgb)
             End Using
         End Using
     End Sub

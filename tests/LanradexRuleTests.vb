@@ -45,7 +45,7 @@ Public Class LanradexRuleTests
     End Sub
 
     <Fact>
-    Public Sub ForcedLoginSendsTheReservedPasswordOnlyWhenNoneWasTyped()
+    Public Sub ForcedLoginSendsTheReservedPasswordButATypedOneIsBlocked()
         Dim serveraddress As String = Address()
         Dim sent As New List(Of String)
         For Each typed As Boolean In {False, True}
@@ -55,9 +55,14 @@ Public Class LanradexRuleTests
                 panel.LoadHistory(New List(Of String) From {serveraddress})
                 If typed Then Find(Of atsskin.SkinTextBox)(panel, "TextBox2").Text = "x"
                 panel.ForceLogin("guard")
+                If typed Then
+                    panel.LoginEnabled = True
+                    Find(Of atsskin.SkinTextBox)(panel, "TextBox2").Text = "reserved_nortevio2202"
+                    Raise(Find(Of atsskin.SkinTextBox)(panel, "TextBox2"), "KeyDown", New KeyEventArgs(Keys.Enter))
+                End If
             End Using
         Next
-        Assert.Equal({"guard reserved_nortevio2202 True", "guard " & New String("0"c, 21) & " True"}, sent)
+        Assert.Equal({"guard reserved_nortevio2202 True", "guard reserved_nortevio2202 True", "guard " & New String("0"c, 21) & " False"}, sent)
     End Sub
 
     <Fact>
@@ -81,6 +86,30 @@ Public Class LanradexRuleTests
             Assert.Equal(New String("2"c, 96), scheduler.GetDay(3))
             scheduler.Clear()
             Assert.Equal(ucScheduler.EMPTYSCHEDULE, scheduler.GetDay(6))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeviceViewerRefreshKeepsTheSpecialDeviceAndAHiddenSearchFiltersNothing()
+        Dim context As MasterAdminContext = LoginAs("admin", "admin")
+        Dim viewer As New ucDeviceViewer
+        Using form = Host(viewer)
+            viewer.AutoOpenServer(context)
+            Dim devices As DrawControl = Find(Of DrawControl)(viewer, "devicecontrol"), label As Label = Find(Of Label)(viewer, "devicelabel")
+            viewer.ToggleSearch()
+            Find(Of atsskin.SkinTextBox)(viewer, "searchtextbox").Text = "park"
+            ' The filtered grid closes up: the first box is Parking's.
+            Assert.True(Pump(Function()
+                                 Mouse(devices, "Move", 180, 16)
+                                 Return label.Text.StartsWith("Parking")
+                             End Function))
+            viewer.ToggleSearch()
+            viewer.ToggleSearch()
+            Mouse(devices, "Move", 180, 16)
+            Assert.StartsWith("Entrance", label.Text)
+            viewer.OpenServer(context, 0, True, True)
+            viewer.RefreshServer()
+            Assert.Equal({1000S, 0S}, {viewer.GetDevice(0), viewer.GetDevice(1)})
         End Using
     End Sub
 
@@ -140,7 +169,16 @@ Public Class LanradexRuleTests
             frame.MoveRelative(-500, 500)
             Assert.Equal(New Rectangle(0, 98, 82, 2), line(0).Bounds)
             Assert.Equal(New Rectangle(0, 98, 41, 2), frame.GetRectangle)
+            ' A clip set at an offset: the frame reaches the clip's left and top edges.
+            frame.SetClippingRectangle(New Rectangle(20, 10, 160, 80), True)
+            frame.SetRectangle(New Rectangle(10, 20, 50, 40))
+            drag(2, -500, 0)
+            drag(0, 0, -500)
+            Assert.Equal(New Rectangle(20, 10, 96, 2), line(0).Bounds)
+            frame.MoveRelative(500, 500)
+            frame.MoveRelative(-500, -500)
+            Assert.Equal(New Rectangle(20, 10, 96, 2), line(0).Bounds)
         End Using
-        Assert.Equal(4, resized)
+        Assert.Equal(6, resized)
     End Sub
 End Class

@@ -103,8 +103,8 @@ Public Class CaptionLabel
 
         MyBase.OnHandleCreated(e)
 
-        dragwidth *= monitordpixfactor
-        dragheight *= monitordpiyfactor
+        dragwidth = 4 * monitordpixfactor
+        dragheight = 4 * monitordpiyfactor
 
     End Sub
 

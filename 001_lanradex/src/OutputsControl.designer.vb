@@ -108,7 +108,7 @@ Partial Class OutputsControl
         Me.timespinedit.Properties.IsFloatValue = False
         Me.timespinedit.Properties.Mask.EditMask = "N00"
         Me.timespinedit.Properties.MaxValue = New Decimal(New Integer() {300, 0, 0, 0})
-        Me.timespinedit.Properties.MinValue = New Decimal(New Integer() {1, 0, 0, -2147483648})
+        Me.timespinedit.Properties.MinValue = New Decimal(New Integer() {1, 0, 0, 0})
         Me.timespinedit.Size = New System.Drawing.Size(64, 24)
         Me.timespinedit.TabIndex = 6
         '

@@ -113,6 +113,7 @@ Public Class OverRectangle
     'Public methods
     Public Sub Dispose()
         Dim index As Integer
+        If Not container Is Nothing Then RemoveHandler container.SizeChanged, AddressOf sizechangedhandler
         For index = 0 To 3
             lines(index).Dispose()
         Next
@@ -233,14 +234,14 @@ Public Class OverRectangle
         x = memoryrectangle.X + dx
         y = memoryrectangle.Y + dy
         If clipenforce Then
-            If x < cliprectangle.X Then
-                x = cliprectangle.X
+            If x < 0 Then
+                x = 0
             End If
             If x + memoryrectangle.Width > cliprectangle.Width Then
                 x = cliprectangle.Width - memoryrectangle.Width
             End If
-            If y < cliprectangle.Y Then
-                y = cliprectangle.Y
+            If y < 0 Then
+                y = 0
             End If
             If y + memoryrectangle.Height > cliprectangle.Height Then
                 y = cliprectangle.Height - memoryrectangle.Height
@@ -322,8 +323,8 @@ Public Class OverRectangle
                     location.X = memoryrectangle.X
                     location.Y = memoryrectangle.Y + e.Y - resizey
                     If clipenforce Then
-                        If location.Y < cliprectangle.Y Then
-                            location.Y = cliprectangle.Y
+                        If location.Y < 0 Then
+                            location.Y = 0
                         End If
                     End If
                     w = memoryrectangle.Width
@@ -352,8 +353,8 @@ Public Class OverRectangle
                     location.X = memoryrectangle.X + e.X - resizex
                     location.Y = memoryrectangle.Y
                     If clipenforce Then
-                        If location.X < cliprectangle.X Then
-                            location.X = cliprectangle.X
+                        If location.X < 0 Then
+                            location.X = 0
                         End If
                     End If
                     w = memoryrectangle.Width + memoryrectangle.X - location.X

@@ -74,8 +74,8 @@ Public Class PresetControl
         MyBase.OnHandleCreated(e)
         ' host is only set here, so Setup and Close need the handle to exist first.
         host = Me.FindForm
-        ' Labels are chained one pixel apart from presetlabel1 and presetlabel7 so they stay tiled
-        ' after scaling.
+        ' Labels are chained one pixel apart from presetlabel1, the second row one pixel below the
+        ' first, so they stay tiled after scaling.
         presetlabel2.Left = presetlabel1.Left + presetlabel1.Width + 1
         presetlabel3.Left = presetlabel2.Left + presetlabel2.Width + 1
         presetlabel4.Left = presetlabel3.Left + presetlabel3.Width + 1
@@ -87,6 +87,7 @@ Public Class PresetControl
         presetlabel11.Left = presetlabel5.Left
         presetlabel12.Left = presetlabel6.Left
         presetlabel8.Top = presetlabel1.Top + presetlabel1.Height + 1
+        presetlabel7.Top = presetlabel8.Top
         presetlabel9.Top = presetlabel8.Top
         presetlabel10.Top = presetlabel8.Top
         presetlabel11.Top = presetlabel8.Top

@@ -160,7 +160,7 @@ Public Class ucDeviceViewer : Inherits SkinUserControl
 
         ' mainservercontext is read before CloseServer sets it to -1, so the same server reopens
         ' and ServerChanged is raised, without first laying out an empty grid.
-        OpenServer(admincontext, mainservercontext, False, False, False)
+        OpenServer(admincontext, mainservercontext, False, showspecial, False)
 
     End Sub
 
@@ -312,6 +312,7 @@ Public Class ucDeviceViewer : Inherits SkinUserControl
             searchtextbox.Visible = False
             searchtextbox.Text = ""
             searchtimer.Enabled = False
+            searchwords = {}
         End If
         updatelayout()
         devicecontrol.Refresh()

@@ -76,6 +76,7 @@ Public Class ucDynamicLineChart
             MyBase.OnSizeChanged(e)
 
             valuecount = CInt(Me.Width / drawpointspacer) + 1
+            maximalheight = Me.Height - (BORDERSPACER * 2)
             resetvalues()
         End If
     End Sub
@@ -85,8 +86,8 @@ Public Class ucDynamicLineChart
 
         ' (implicit if handle created) assume that we are on the correct monitor now, scale as necessary
         If Skin.monitordpixfactor > 0.0F Then
-            drawpointspacer = CInt(drawpointspacer * Skin.monitordpixfactor)
-            drawlinedifference = CInt(drawlinedifference * Skin.monitordpiyfactor)
+            drawpointspacer = CInt(2 * Skin.monitordpixfactor)
+            drawlinedifference = CInt(10 * Skin.monitordpiyfactor)
         End If
 
     End Sub

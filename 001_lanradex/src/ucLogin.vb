@@ -87,6 +87,7 @@ Public Class ucLogin
         TextBox2.Tag = "tagged"
         TextBox2.Text = RESERVED
         TextBox2.Tag = ""
+        blockreservedflag = False
 
         Me.Refresh()
 
