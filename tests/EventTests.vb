@@ -186,6 +186,37 @@ Public Class EventTests
         manager.RefreshEvents()
         Assert.Equal(2, rows()(0).status)
         Assert.Equal("", rows()(0).user)
+        ' Without a context an accept change waits, and expired rows still leave.
+        galvefen.eventmaindictionary("LATE") = New galvefen.MainEvent With {.internalid = -1, .eventid = "LATE", .significancy = 2, .accept = "", .timestamp = now}
+        manager.RefreshEvents()
+        galvefen.eventmaindictionary("LATE").timestamp = now - 50000000L * 61L
+        galvefen.eventmaindictionary("NEW").accept = "9|1|7"
+        Dim mine As MasterAdminContext = galvefen.maincontext
+        galvefen.maincontext = Nothing
+        manager.RefreshEvents()
+        Assert.Equal({"NEW"}, rows().Select(Function(row) row.eventid))
+        Assert.Equal(2, rows()(0).status)
+        galvefen.maincontext = mine
+        manager.RefreshEvents()
+        Assert.Equal(3, rows()(0).status)
+    End Sub
+
+    <Fact>
+    Public Sub ARowOfASystemThatIsGoneOpensNoView()
+        LoginAs("admin", "admin")
+        clearevents()
+        Dim opened As New List(Of MasterAdminContext)
+        Dim gone As New MasterAdminContext With {.internalid = 5}
+        Using window As New fObserver
+            window.Show()
+            AddHandler galvefen.observergrid.OpenEventView, Sub(context, source, stream, time, flags) opened.Add(context)
+            galvefen.eventmanager.HandleEvent(gone, 7, Now, 2, "gone", "", "G1", 1, 0, "g", "", "", "")
+            galvefen.observergrid.HandleEvent(galvefen.eventmanager.eventtableid, gone, 7, Now, 2, "gone", "", "G1", 1, 0, "g", "", "", "")
+            view(window).ClearSelection()
+            view(window).SelectRow(0)
+            Assert.Equal(1, view(window).GetSelectedRows.Length)
+        End Using
+        Assert.Empty(opened)
     End Sub
 
     <Fact>

@@ -114,6 +114,8 @@ Public Class fServers
         If e.Node IsNot Nothing Then
             SButton1.Enabled = True
             resultservercontext = CShort(e.Node.Tag) - 1
+        Else
+            SButton1.Enabled = False
         End If
     End Sub
 

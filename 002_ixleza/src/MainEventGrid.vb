@@ -54,6 +54,7 @@ Public Class MainEventGrid
     Private eventcontext As MasterAdminContext ' We need to solve the security context of the grid control for content opening (links) inside the grid. 
 
     Private closealarmdialog As fCloseAlarm
+    Private linkfont As Font
     Private closealarmdialogopen As Boolean
 
 #End Region
@@ -166,10 +167,10 @@ Public Class MainEventGrid
 
         playeventsound(significancy)
 
+        If _Pinned Then Return
+
         eventxposition = eventgrid.LocateByValue("id", id)
         If eventxposition <> Integer.MinValue Then eventgrid.FocusedRowHandle = eventxposition
-
-        If _Pinned Then Return
 
         ' We don't react on GENERAL messages.
         If significancy = 1 Then
@@ -317,6 +318,8 @@ Public Class MainEventGrid
             ' Link clicks in the message column use this context, which comes from the last
             ' handled selection, not from the clicked row.
             eventcontext = admincontext ' Needed for content opening from event grid link clicks 
+            ' A row whose system has no context any more opens no view.
+            If admincontext Is Nothing Then Return
 
             ' Manual selection passes the zero default flags. Automatic selection passes AUTO, or
             ' EMPTY Or AUTO when the source has no alarm-view devices and is not a device.
@@ -425,7 +428,8 @@ Public Class MainEventGrid
                 Else
                     e.Appearance.ForeColor = Skin.KNOWNCOLORS.SKINTEXTCOLOR
                 End If
-                e.Appearance.Font = New Font(e.Appearance.Font, FontStyle.Underline)
+                If linkfont Is Nothing Then linkfont = New Font(e.Appearance.Font, FontStyle.Underline)
+                e.Appearance.Font = linkfont
             End If
 
             Return

@@ -134,7 +134,8 @@ Public Class MainEventManager
                     If eventdisplaydictionary.TryGetValue(.eventid, item) Then
                         'item is already in the event list, we check now if is has changed.
                         'because an item is only changed when it has been accepted
-                        If .accept <> item.eventaccept Then
+                        ' Without a context the change waits for a later refresh.
+                        If .accept <> item.eventaccept AndAlso context IsNot Nothing Then
                             'the accept state has changed
                             item.eventaccept = .accept
                             Dim rows As ALARMSRow()

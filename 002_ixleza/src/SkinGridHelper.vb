@@ -198,7 +198,7 @@ Public Class SkinGridHelper(Of rowtype As DataRow)
 
     e.Appearance.DrawString(e.Cache, e.Info.Caption, captionrect)
 
-    Dim textsize As SizeF = e.Graphics.MeasureString(e.Info.Caption, gridview.Appearance.ViewCaption.Font)
+    Dim textsize As SizeF = e.Graphics.MeasureString(e.Info.Caption, e.Appearance.Font)
     Dim textwidth As Integer = CInt(textsize.Width)
 
     For Each element As DrawElementInfo In e.Info.InnerElements
@@ -359,7 +359,7 @@ Public Class SkinGridHelper(Of rowtype As DataRow)
       Else
         ' Records whether the editor opens on the marked editable cell, which selects its back
         ' colour and the length limit.
-        editdataflag = editrow > -1
+        editdataflag = editrow > -1 AndAlso editrow = gridview.FocusedRowHandle AndAlso editcolumn = gcolumn.AbsoluteIndex
       End If
     End If
   End Sub
@@ -368,6 +368,7 @@ Public Class SkinGridHelper(Of rowtype As DataRow)
     Dim editor As BaseEdit = gridview.ActiveEditor
 
     ' Releasing the button over an open editor must still end the drag.
+    RemoveHandler editor.MouseUp, AddressOf gridview_MouseUp
     AddHandler editor.MouseUp, AddressOf gridview_MouseUp
 
     editor.BackColor = If(editdataflag, KNOWNCOLORS.SKINFACEDARKCOLOR, KNOWNCOLORS.SKINSELECTCOLORMODERNHIGH)
@@ -393,7 +394,7 @@ Public Class SkinGridHelper(Of rowtype As DataRow)
     Dim newrow As Integer = -1
     Dim newcolumn As Integer = -1
 
-    If gridview.Editable AndAlso Not gridview.OptionsBehavior.ReadOnly AndAlso info.InRowCell AndAlso Not info.Column.OptionsColumn.ReadOnly Then
+    If gridview.Editable AndAlso Not gridview.OptionsBehavior.ReadOnly AndAlso info.InRowCell AndAlso Not info.Column.OptionsColumn.ReadOnly AndAlso info.Column.OptionsColumn.AllowEdit Then
       newrow = info.RowHandle
       newcolumn = info.Column.AbsoluteIndex
     End If

@@ -97,6 +97,8 @@ Public Class SkinImageBox
             bufferedproperty = value
             If value Then
                 SetStyle(ControlStyles.OptimizedDoubleBuffer, True)
+            Else
+                SetStyle(ControlStyles.OptimizedDoubleBuffer, False)
             End If
         End Set
     End Property

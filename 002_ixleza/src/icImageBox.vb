@@ -121,6 +121,7 @@ Public Class icImageBox
 
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint, True)
         Me.SetStyle(ControlStyles.UserPaint, True)
+        Me.SetStyle(ControlStyles.ResizeRedraw, True)
 
     End Sub
 
