@@ -279,7 +279,7 @@ Public Class OverRectangle
                                     ByVal index As Integer, _
                                     ByVal resizable As Boolean)
         ' Tag holds the edge index, and mousemovehandler reads it back to decide which edge moves.
-        line.Name = "line" & solrenor.Converter.ToString(index)
+        line.Name = "line" & atscomm.Converter.ToString(index)
         line.Tag = index
         line.Location = New Point(0, 0)
         ' Thickness 2 matches the minimum size of 2 and the -2 offsets in drawrectangle.

@@ -38,7 +38,7 @@ Public Class DeviceBox
         rect = New Rectangle(_Location, _Size)
         ' The fill is inset by one scaled pixel per side, rounded, leaving a border of background.
         ' Contains still uses the full rectangle.
-        rect.Inflate(-CInt(telmevia.Skin.monitordpixfactor), -CInt(telmevia.Skin.monitordpiyfactor))
+        rect.Inflate(-CInt(atsskin.Skin.monitordpixfactor), -CInt(atsskin.Skin.monitordpiyfactor))
         g.FillRectangle(backbrush, rect)
         If _Text <> "" Then
             ' Text is anchored at the box centre, so the caller's format decides placement; Center

@@ -101,7 +101,7 @@ Public Class icDrawText
                     Math.Max(0.8F * Height, 2), _
                     FontStyle.Regular, _
                     GraphicsUnit.Pixel)
-            superfluouspixels = CInt(SPACERX * telmevia.Skin.monitordpixfactor)
+            superfluouspixels = CInt(SPACERX * atsskin.Skin.monitordpixfactor)
             controlwidth = _
                 CInt(graphics.MeasureString(textproperty, measurefont).Width) + _
                 CInt(superfluouspixels)

@@ -15,8 +15,8 @@ Public Class SelectionRectangle
     Public Sub New(ByVal width As Integer, _
                    ByVal color As Color)
         ' Frame thickness per axis, floored: width 2 at factor 1.3 gives 2.6, stored as 2.
-        selectionw = CInt(Math.Floor(width * telmevia.Skin.monitordpixfactor))
-        selectionh = CInt(Math.Floor(width * telmevia.Skin.monitordpiyfactor))
+        selectionw = CInt(Math.Floor(width * atsskin.Skin.monitordpixfactor))
+        selectionh = CInt(Math.Floor(width * atsskin.Skin.monitordpiyfactor))
         selectioncolor = color
     End Sub
     Public Property Visible() As Boolean

@@ -1,5 +1,5 @@
 Partial Class ucDynamicLineChart
-    Inherits telmevia.SkinUserControl
+    Inherits atsskin.SkinUserControl
 
     <System.Diagnostics.DebuggerNonUserCode()>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)

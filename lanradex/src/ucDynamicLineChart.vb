@@ -1,4 +1,4 @@
-Imports telmevia
+Imports atsskin
 
 Public Class ucDynamicLineChart
 
