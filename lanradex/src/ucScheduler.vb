@@ -517,7 +517,7 @@ Public Class ucScheduler
         Try
             ' A missing or unreadable cursor file is ignored. mycursor then stays Nothing, and
             ' startdraw keeps the current cursor.
-            mycursor = New Cursor(ats.cursorpath & "schedule.cur")
+            mycursor = New Cursor(galvefen.cursorpath & "schedule.cur")
         Catch ex As Exception
 
         End Try
@@ -790,6 +790,6 @@ Public Class ucScheduler
     End Sub
 
     Private Sub infobutton_Click(sender As Object, e As EventArgs) Handles infobutton.Click
-        ats.MsgBox2(FindForm, ats.GetText("ucScheduler", 1), MsgBoxStyle.Information, ats.msgboxtitle, CType(0, MsgBoxResult), False)
+        galvefen.MsgBox2(FindForm, galvefen.GetText("ucScheduler", 1), MsgBoxStyle.Information, galvefen.msgboxtitle, CType(0, MsgBoxResult), False)
     End Sub
 End Class
