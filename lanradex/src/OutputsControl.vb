@@ -77,7 +77,7 @@ Public Sub Close()
 
     statusopen = False
     refreshoutputs()
-    timespinedit.Value = 5
+    timespinedit.Value = DEFAULTPULSETIME
 End Sub
 #End Region
 

@@ -331,9 +331,9 @@ Public Class OverRectangle
                     ' The bottom edge stays put: Y 10, Height 50, with the top dragged to 20,
                     ' gives Height 40. Below 2 the top is pinned 2 pixels above the bottom.
                     h = memoryrectangle.Height + memoryrectangle.Top - location.Y
-                    If h < 2 Then
-                        location.Y = memoryrectangle.Y + memoryrectangle.Height - 2
-                        h = 2
+                    If h < MINSIZE Then
+                        location.Y = memoryrectangle.Y + memoryrectangle.Height - MINSIZE
+                        h = MINSIZE
                     End If
                 Case 1 'Bottom line
                     location.X = memoryrectangle.X
@@ -346,8 +346,8 @@ Public Class OverRectangle
                             h = cliprectangle.Height - location.Y
                         End If
                     End If
-                    If h < 2 Then
-                        h = 2
+                    If h < MINSIZE Then
+                        h = MINSIZE
                     End If
                 Case 2 'Left line
                     location.X = memoryrectangle.X + e.X - resizex
@@ -359,9 +359,9 @@ Public Class OverRectangle
                     End If
                     w = memoryrectangle.Width + memoryrectangle.X - location.X
                     h = memoryrectangle.Height
-                    If w < 2 Then
-                        location.X = memoryrectangle.X + memoryrectangle.Width - 2
-                        w = 2
+                    If w < MINSIZE Then
+                        location.X = memoryrectangle.X + memoryrectangle.Width - MINSIZE
+                        w = MINSIZE
                     End If
                 Case 3 'Right line
                     location.X = memoryrectangle.X
@@ -373,8 +373,8 @@ Public Class OverRectangle
                             w = cliprectangle.Width - location.X
                         End If
                     End If
-                    If w < 2 Then
-                        w = 2
+                    If w < MINSIZE Then
+                        w = MINSIZE
                     End If
             End Select
             ' Resize is raised only from a mouse drag that actually changed the rectangle, never
@@ -463,9 +463,9 @@ Public Class OverRectangle
                     End If
                 End If
                 'Adjust for minimum size
-                If rectangletransform.Width < 2 Then
+                If rectangletransform.Width < MINSIZE Then
                     ' The minimum of 2 matches the 2-pixel line thickness.
-                    rectangletransform.Width = 2
+                    rectangletransform.Width = MINSIZE
                     If clipenforce Then
                         If rectangletransform.Right - 1 > cliprectangle.Width Then
                             rectangletransform.X = rectangletransform.X - (rectangletransform.Right - 1 - cliprectangle.Width)
@@ -473,8 +473,8 @@ Public Class OverRectangle
                         End If
                     End If
                 End If
-                If rectangletransform.Height < 2 Then
-                    rectangletransform.Height = 2
+                If rectangletransform.Height < MINSIZE Then
+                    rectangletransform.Height = MINSIZE
                     If clipenforce Then
                         If rectangletransform.Bottom - 1 > cliprectangle.Height Then
                             rectangletransform.Y = rectangletransform.Y - (rectangletransform.Bottom - 1 - cliprectangle.Height)

@@ -97,7 +97,7 @@ Public Class PresetControl
 
     Private Sub installhandlers()
         presetlabels = New Label() {presetlabel1, presetlabel2, presetlabel3, presetlabel4, presetlabel5, presetlabel6, presetlabel7, presetlabel8, presetlabel9, presetlabel10, presetlabel11, presetlabel12}
-        For i As Integer = 0 To 11
+        For i As Integer = 0 To PRESETPAGE - 1
             AddHandler presetlabels(i).MouseEnter, AddressOf mouseenterhandler
             AddHandler presetlabels(i).MouseLeave, AddressOf mouseleavehandler
             AddHandler presetlabels(i).MouseDown, AddressOf mousedownhandler
@@ -106,7 +106,7 @@ Public Class PresetControl
     End Sub
 
     Private Sub removehandlers()
-        For i As Integer = 0 To 11
+        For i As Integer = 0 To PRESETPAGE - 1
             RemoveHandler presetlabels(i).MouseEnter, AddressOf mouseenterhandler
             RemoveHandler presetlabels(i).MouseLeave, AddressOf mouseleavehandler
             RemoveHandler presetlabels(i).MouseDown, AddressOf mousedownhandler
@@ -159,7 +159,7 @@ Public Class PresetControl
     End Sub
 
     Private Sub refreshpresets()
-        For i As Integer = 0 To 11
+        For i As Integer = 0 To PRESETPAGE - 1
             Dim presetid As Integer = statusoffset + i + 1
             presetlabels(i).Text = If(presetid <= 100, atscomm.Converter.ToString(presetid), "")
             presetlabels(i).Enabled = presetlabels(i).Text <> ""

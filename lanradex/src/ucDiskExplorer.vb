@@ -15,7 +15,7 @@ Public Class ucDiskExplorer
         ' Load fills the chart array, so until then every entry is Nothing and this call draws
         ' nothing.
         If piecharts(0) Is Nothing Then Exit Sub
-        For i = 0 To 23
+        For i = 0 To MAXDRIVES - 1
             piecharts(i).Visible = False
         Next
         Dim values() As Long
@@ -48,7 +48,7 @@ Public Class ucDiskExplorer
         ' below the charts.
         Dim maxheight As Integer = Me.Height - SystemInformation.HorizontalScrollBarHeight - CInt(8 * atsskin.Skin.monitordpiyfactor)
         Dim maxwidth As Integer = atsskin.Skin.monitordpixfactor * 200
-        For i = 0 To 23
+        For i = 0 To MAXDRIVES - 1
             piecharts(i).Height = maxheight
             piecharts(i).Width = maxwidth
             ' Each chart sits at a fixed slot by index, so chart 3 starts at three chart widths.

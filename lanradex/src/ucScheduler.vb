@@ -29,7 +29,7 @@ Public Class ucScheduler
     Private Const QCOUNT As Integer = 96
     Private Const MASTERCOUNT As Integer = 672
 
-    Public Shared EMPTYSCHEDULE As String = "".PadRight(96, "0"c)
+    Public Shared EMPTYSCHEDULE As String = "".PadRight(QCOUNT, "0"c)
 
     Private drawdaylabels() As String = {"Mo", "Tu", "We", "Th", "Fr", "Sa", "Su"}
     Private drawbarwidth As Integer
@@ -290,7 +290,7 @@ Public Class ucScheduler
     Public Sub SetDay(day As Integer, dayschedule As String)
         Dim qstart As Integer = day * QCOUNT
 
-        For qindex As Integer = 0 To 95
+        For qindex As Integer = 0 To QCOUNT - 1
             Dim part As String = dayschedule.Substring(qindex, 1)
             Dim fail As Boolean = True
             Dim _int As Integer = Converter.ToInteger(part, fail)
@@ -599,7 +599,7 @@ Public Class ucScheduler
         index = 0
 
         For row As Integer = 0 To 6
-            For col As Integer = 0 To 95
+            For col As Integer = 0 To QCOUNT - 1
                 barbrush.Color = schedulecolors(index)
                 e.Graphics.FillRectangle(barbrush, drawstartx + col * drawbarwidth, drawstarty + row * (drawbarheight + drawbarspacer), drawbarwidth, drawbarheight)
                 index += 1
