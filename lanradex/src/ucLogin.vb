@@ -166,7 +166,7 @@ Public Class ucLogin
 
                     If mode = 1 Then
 
-                        validatedata2()
+                        validatenewpassword()
 
                     End If
 
@@ -178,7 +178,7 @@ Public Class ucLogin
 
     End Sub
 
-    Private Sub SComboBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles serverbox.KeyDown
+    Private Sub serverbox_KeyDown(sender As Object, e As KeyEventArgs) Handles serverbox.KeyDown
 
         If e.KeyValue = Keys.Enter Then
 
@@ -235,7 +235,7 @@ Public Class ucLogin
 
     End Sub
 
-    Private Sub validatedata2()
+    Private Sub validatenewpassword()
 
         If TextBox1.Text = "" Then
 

@@ -59,14 +59,14 @@ Public Class ucPieChart
             ' Share of the first count in whole degrees, e.g. 1 and 3 give 90; the two counts must
             ' not sum to zero.
             Dim angle0 As Integer = CInt(chartvalues(0) / (chartvalues(0) + chartvalues(1)) * 360)
-            Dim agle1 As Integer = 360 - angle0
+            Dim angle1 As Integer = 360 - angle0
             Dim drawbrush = New SolidBrush(chartcolors(0))
 
             e.Graphics.FillPie(drawbrush, r, chartangle, angle0)
             drawbrush.Color = chartcolors(1)
             ' A negative sweep from the same start fills the rest backwards, so rounding leaves no
             ' gap.
-            e.Graphics.FillPie(drawbrush, r, chartangle, -agle1)
+            e.Graphics.FillPie(drawbrush, r, chartangle, -angle1)
             drawbrush.Dispose()
 
         End If

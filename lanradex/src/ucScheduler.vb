@@ -58,7 +58,7 @@ Public Class ucScheduler
     Private iscombobox As Boolean
     Private comboboxes() As SkinComboBox
     Private isschedulerenabled As Boolean
-    Private iscomboxboxenabled(4) As Boolean
+    Private iscomboboxenabled(4) As Boolean
 
     ''' <summary>
     ''' Read once at construction; a later change to the system setting is not picked up.
@@ -99,8 +99,8 @@ Public Class ucScheduler
                 SComboBox5.SelectedIndex = -1
             End If
 
-            For index As Integer = 0 To UBound(iscomboxboxenabled)
-                iscomboxboxenabled(index) = enable
+            For index As Integer = 0 To UBound(iscomboboxenabled)
+                iscomboboxenabled(index) = enable
             Next
         End Set
     End Property
@@ -115,7 +115,7 @@ Public Class ucScheduler
     ''' </summary>
     Public Sub EnableOptions(ParamArray enable As Boolean())
         For index As Integer = 0 To UBound(enable)
-            iscomboxboxenabled(index) = enable(index)
+            iscomboboxenabled(index) = enable(index)
 
             comboboxes(index).Enabled = enable(index)
 
@@ -292,9 +292,7 @@ Public Class ucScheduler
 
         For qindex As Integer = 0 To QCOUNT - 1
             Dim part As String = dayschedule.Substring(qindex, 1)
-            Dim fail As Boolean = True
-            Dim _int As Integer = Converter.ToInteger(part, fail)
-            schedulecolors(qstart + qindex) = getcolorforindex(_int)
+            schedulecolors(qstart + qindex) = getcolorforindex(Converter.ToInteger(part, True))
         Next
 
         If suspendrefreshflag = False Then
