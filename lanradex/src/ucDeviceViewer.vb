@@ -373,9 +373,9 @@ Public Class ucDeviceViewer : Inherits SkinUserControl
             ' "ALL" means no restriction. Otherwise the string is put into an IN filter as the
             ' list of allowed ids.
             If devicepermission = "ALL" Then
-                devicedatarows = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of MainServerDataSet.DEVICESRow)).Select()
+                devicedatarows = admincontext.servers(mainservercontext).serverdataset.DEVICES.Select()
             Else
-                devicedatarows = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of MainServerDataSet.DEVICESRow)).Select("id IN (" + devicepermission + ")")
+                devicedatarows = admincontext.servers(mainservercontext).serverdataset.DEVICES.Select("id IN (" + devicepermission + ")")
             End If
         Else
             ' Special mode shows one row with id 1000, created but not added to the table. Its box
@@ -699,7 +699,7 @@ Public Class ucDeviceViewer : Inherits SkinUserControl
 
         If Not showspecial Then
             ' Looked up by id on every hover. With no matching row the labels are left unchanged.
-            Dim deviceinfo() As MainServerDataSet.DEVICESRow = CType(admincontext.servers(mainservercontext).serverdataset.DEVICES, AutoDataTable(Of MainServerDataSet.DEVICESRow)).Select("id=" + atscomm.Converter.ToString(devicenumber))
+            Dim deviceinfo() As MainServerDataSet.DEVICESRow = admincontext.servers(mainservercontext).serverdataset.DEVICES.Select("id=" + atscomm.Converter.ToString(devicenumber))
             If deviceinfo.Length = 0 Then Exit Sub
             Dim info As String = deviceinfo(0).name
             If showaddress Then
