@@ -20,9 +20,7 @@ Public Class ucDiskExplorer
         Next
         Dim values() As Long
         Dim txtheader, txtfooter As String
-        Dim drawnum As Integer
         If drives Is Nothing Then Exit Sub
-        Dim maxwidth As Integer = atsskin.Skin.monitordpixfactor * 200
         For i = 0 To drives.Count - 1
             ' A drive with no total size keeps its chart hidden, leaving an empty slot at that
             ' position.
@@ -34,7 +32,6 @@ Public Class ucDiskExplorer
             txtfooter = getfootertext(drives(i).total, drives(i).free)
             piecharts(i).ShowChart(txtheader, txtfooter, values, chartcolors, DRAWANGLE)
             piecharts(i).Visible = True
-            drawnum += 1
         Next
     End Sub
 
