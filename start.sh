@@ -3,7 +3,7 @@
 # lanradex example) under the current DISPLAY. Lines typed here go to the server stand-in as events.
 cd "$(dirname "$0")"
 if [ "$1" = "example" ]; then shift; target=lanradex/example/example.vbproj; exe=lanradex/example/bin/Debug/net48/example.exe
-else target=002_ixleza/src/ixleza.vbproj; exe=002_ixleza/src/bin/Debug/net48/ixleza.exe; fi
+else target=ixleza/src/ixleza.vbproj; exe=ixleza/src/bin/Debug/net48/ixleza.exe; fi
 dotnet build -v q -nologo -clp:"ErrorsOnly;NoSummary" "$target" && dotnet build -v q -nologo -clp:"ErrorsOnly;NoSummary" stubs/server/server.vbproj || exit 1
 (sleep 2; mono "$exe" "$@") &
 cd stubs/server/bin/Debug/net48 && exec mono server.exe
