@@ -95,14 +95,14 @@ Public Class MainEventGrid
         eventgrid.Columns(6).Caption = GetText(LANGUAGECODE, 39) ' EventFlag
         eventgrid.Columns(7).Caption = GetText(LANGUAGECODE, 31) ' Message
 
-        EventGridControl.DataSource = ats.eventgridtable
+        EventGridControl.DataSource = galvefen.eventgridtable
 
         ' The helper must exist before any event arrives, because the handlers use it. Assigning
         ' it to the WithEvents field subscribes SelectionChanged.
         eventgridhelper = New SkinGridHelper(Of ALARMSRow)(eventgrid, False, SkinGridStyle.None)
         eventgrid.ClearSelection()
 
-        setsorting(ats.eventsorting)
+        setsorting(galvefen.eventsorting)
     End Sub
 
     ' Handle incoming Events
@@ -127,10 +127,10 @@ Public Class MainEventGrid
         End If
 
         ' Check that the change is allowed by timer
-        If Now.Subtract(eventlastviewchange).TotalSeconds < ats.atslocal.eventchange Then Exit Sub
+        If Now.Subtract(eventlastviewchange).TotalSeconds < galvefen.atslocal.eventchange Then Exit Sub
 
         ' Give focus to observer now if we are allowed to do it.
-        If ats.atslocal.eventontop > 0 Then
+        If galvefen.atslocal.eventontop > 0 Then
             ' Setting TopMost and then clearing it again brings the form above other windows once,
             ' without leaving it always on top.
             Dim formtochange As Form = Me.FindForm
@@ -178,7 +178,7 @@ Public Class MainEventGrid
         End If
 
         ' Check that the change is allowed by timer
-        If Now.Subtract(eventlastviewchange).TotalSeconds < ats.atslocal.eventchange Then Exit Sub
+        If Now.Subtract(eventlastviewchange).TotalSeconds < galvefen.atslocal.eventchange Then Exit Sub
 
         ' A Nothing context with source -1 opens the view without any particular event.
         RaiseEvent OpenEventView(Nothing, -1, 0, DateTime.MinValue, EVENTFLAGS.NONE)
@@ -198,7 +198,7 @@ Public Class MainEventGrid
     Public Sub UploadEventCallback(ByVal systemid As Integer, ByVal eventid As String, ByVal comment As String)
         Dim admincontext As MasterAdminContext
 
-        admincontext = ats.GetAdminContext(systemid)
+        admincontext = galvefen.GetAdminContext(systemid)
         ' Only contexts with a non-zero id are closed from this callback.
         If admincontext Is Nothing OrElse admincontext.id = 0 Then
             Exit Sub
@@ -253,7 +253,7 @@ Public Class MainEventGrid
     End Sub
 
     Public Sub UpdateSorting()
-        setsorting(ats.eventsorting)
+        setsorting(galvefen.eventsorting)
     End Sub
 
 #End Region
@@ -284,9 +284,9 @@ Public Class MainEventGrid
         soundfilename = ""
         Select Case significancy
             Case 1 ' General 
-                soundfilename = ats.atslocal.eventsound
+                soundfilename = galvefen.atslocal.eventsound
             Case 2 ' Alarm
-                soundfilename = ats.atslocal.alarmsound
+                soundfilename = galvefen.atslocal.alarmsound
         End Select
 
         ' "EMPTY" means no sound is configured.
@@ -313,7 +313,7 @@ Public Class MainEventGrid
         selectedrow = eventgridhelper.GetSingleSelectedRow
         If Not selectedrow Is Nothing AndAlso selectedrow.contextbaseid >= 0 AndAlso selectedrow.eventsourceid >= 0 Then
 
-            admincontext = ats.GetAdminContext(selectedrow.systemid)
+            admincontext = galvefen.GetAdminContext(selectedrow.systemid)
 
             ' Link clicks in the message column use this context, which comes from the last
             ' handled selection, not from the clicked row.
@@ -547,7 +547,7 @@ Public Class MainEventGrid
         row = Me.eventgridhelper.GetSingleSelectedRow
 
         If row Is Nothing Then Exit Sub
-        context = ats.GetAdminContext(row.systemid)
+        context = galvefen.GetAdminContext(row.systemid)
         hostform = FindForm()
         ' Status 4 is Done. Done alarms, alarms without an eventid and alarms without a context
         ' are refused. Only message level 1 shows a message box.
@@ -624,11 +624,11 @@ Public Class MainEventGrid
                     ' "1234|7|99" with main user 3 and internal id 42 becomes "1234|3|42".
                     If accept <> "" Then
                         parsedataaccept(accept, dataaccept, userid, userinternalid)
-                        accept = getdataaccept(dataaccept, ats.maincontext.userid, ats.maincontext.userinternalid2)
+                        accept = getdataaccept(dataaccept, galvefen.maincontext.userid, galvefen.maincontext.userinternalid2)
                     End If
                     ' The sender is the main context, while the target system is identified by
                     ' context.internalid.
-                    senduploadalarmcommand(hostform, ats.maincontext, context.internalid, eventid, row.eventsourceid, row.starttime, row.message, row.name1, row.name2, row.name3, row.data, reasontext, row.streamid, row.stoptime, accept)
+                    senduploadalarmcommand(hostform, galvefen.maincontext, context.internalid, eventid, row.eventsourceid, row.starttime, row.message, row.name1, row.name2, row.name3, row.data, reasontext, row.streamid, row.stoptime, accept)
                     Exit Sub
                 End If
         End Select
@@ -719,7 +719,7 @@ Public Class MainEventGrid
                 deviceobject = context.servers(device - 1).serverdataset.DEVICES.Select("id=" + Converter.ToString(unit))
                 ' A geolevel above 0 places the item on a map level. A mapsynchronization value of
                 ' 1 or less disables all map signals.
-                If UBound(deviceobject) > -1 AndAlso deviceobject(0).geolevel > 0 AndAlso ats.atslocal.mapsynchronization > 1 Then
+                If UBound(deviceobject) > -1 AndAlso deviceobject(0).geolevel > 0 AndAlso galvefen.atslocal.mapsynchronization > 1 Then
                     RaiseEvent MapSynchroDevice(deviceobject(0).geolevel, device, unit)
                 End If
             End If
@@ -735,7 +735,7 @@ Public Class MainEventGrid
             CommonShared.ParseExternalEventSource(eventsourceid, objectid, elementid)
             ' Raise event only if eventsource is in map
             elementobject = context.admindataset.OBJECTELEMENTS.Select("objectid=" + Converter.ToString(objectid) + " AND elementid=" + Converter.ToString(elementid))
-            If UBound(elementobject) > -1 AndAlso elementobject(0).geolevel > 0 AndAlso ats.atslocal.mapsynchronization > 1 Then
+            If UBound(elementobject) > -1 AndAlso elementobject(0).geolevel > 0 AndAlso galvefen.atslocal.mapsynchronization > 1 Then
                 RaiseEvent MapSynchroElement(elementobject(0).geolevel, objectid, elementid)
                 ' External sources suppress the generic event only when the element is found on a
                 ' map.
@@ -744,7 +744,7 @@ Public Class MainEventGrid
 
         End If
 
-        If useevent AndAlso ats.atslocal.mapsynchronization > 1 Then
+        If useevent AndAlso galvefen.atslocal.mapsynchronization > 1 Then
             ' Send signal to map component
             RaiseEvent MapSynchroEvent(eventsourceid)
         End If
@@ -755,8 +755,8 @@ Public Class MainEventGrid
 
 #Region "Sorting"
 
-    Private Function getsorting() As ats.MainEventSorting
-        Dim how As ats.MainEventSorting
+    Private Function getsorting() As galvefen.MainEventSorting
+        Dim how As galvefen.MainEventSorting
         Dim i As Integer
 
 
@@ -773,7 +773,7 @@ Public Class MainEventGrid
         Return how
     End Function
 
-    Private Sub setsorting(ByVal how As ats.MainEventSorting)
+    Private Sub setsorting(ByVal how As galvefen.MainEventSorting)
         If how.column = -1 Then Exit Sub
         ' Sorting is reset only when the order differs. ClearSorting also removes sorting on other
         ' columns.
@@ -785,9 +785,9 @@ Public Class MainEventGrid
 
     Private Sub eventgrid_EndSorting(ByVal sender As Object, ByVal e As EventArgs) Handles eventgrid.EndSorting
 
-        ' Every user sort is stored in ats.eventsorting, which LoadGrid and UpdateSorting apply
+        ' Every user sort is stored in galvefen.eventsorting, which LoadGrid and UpdateSorting apply
         ' again.
-        ats.eventsorting = getsorting()
+        galvefen.eventsorting = getsorting()
     End Sub
 
 #End Region

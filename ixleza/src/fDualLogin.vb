@@ -73,20 +73,20 @@ Public Class fDualLogin
         ' Replies for another admin context, or for an attempt older than the latest session id,
         ' are ignored.
         If context.id <> Me.logincontext.id Then Exit Sub
-        If sessionid <> ats.dualloginsessionid Then Exit Sub
+        If sessionid <> galvefen.dualloginsessionid Then Exit Sub
 
         Select Case result
 
             Case "ok"
 
-                Me.statuslabel.Text = ats.GetText(Me.Name, 22)
+                Me.statuslabel.Text = galvefen.GetText(Me.Name, 22)
 
                 Me.loginpanel.Visible = False
                 Me.loggedpanel.Visible = True
 
                 Call setdualcontext(context, userid, userinternalid)
 
-                Me.userlabel.Text = ats.GetUserName(context, userinternalid)
+                Me.userlabel.Text = galvefen.GetUserName(context, userinternalid)
 
                 Me.loginstatus = 2
 
@@ -98,7 +98,7 @@ Public Class fDualLogin
 
             Case "badlogin"
 
-                Me.statuslabel.Text = ats.GetText(Me.Name, 21)
+                Me.statuslabel.Text = galvefen.GetText(Me.Name, 21)
 
                 Me.usertextbox.Focus()
 
@@ -112,7 +112,7 @@ Public Class fDualLogin
     Private Sub fDualLogin_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
         'load texts
-        Call ats.LoadTexts(Me)
+        Call galvefen.LoadTexts(Me)
 
     End Sub
 
@@ -133,7 +133,7 @@ Public Class fDualLogin
         If String.Compare(username, Me.logincontext.username, True) = 0 Then
 
             'login user is same of the master user
-            Call ats.MessageBox(Me, ats.GetText(Me.Name, 30), MsgBoxStyle.Critical, ats.msgboxtitle, CType(0, MsgBoxResult))
+            Call galvefen.MessageBox(Me, galvefen.GetText(Me.Name, 30), MsgBoxStyle.Critical, galvefen.msgboxtitle, CType(0, MsgBoxResult))
 
             Me.usertextbox.Focus()
 
@@ -156,10 +156,10 @@ Public Class fDualLogin
 
             ' Raised before sending, so the command carries the new id and any late reply to an
             ' earlier attempt fails the check in DualLoginCallback.
-            ats.dualloginsessionid += 1
+            galvefen.dualloginsessionid += 1
 
             'set as logging in
-            Me.statuslabel.Text = ats.GetText("fObserver", 16)
+            Me.statuslabel.Text = galvefen.GetText("fObserver", 16)
             Call sendloginmessage(Me.loginusername, Me.loginpassword)
 
         End If
@@ -174,13 +174,13 @@ Public Class fDualLogin
         'build command
         cmdarray(0) = "user"
         cmdarray(1) = "duallogin"
-        cmdarray(2) = atscomm.Converter.ToString(ats.dualloginsessionid)
+        cmdarray(2) = atscomm.Converter.ToString(galvefen.dualloginsessionid)
         cmdarray(3) = username
         cmdarray(4) = password
 
         'send command
         If Me.logincontext.admincommander.SendCommand(cmdarray, 0, 0, False, 0, Nothing) = False Then
-            Me.statuslabel.Text = ats.GetText(Me.Name, 21)
+            Me.statuslabel.Text = galvefen.GetText(Me.Name, 21)
         End If
 
         ' Set whether or not the send succeeded.
@@ -203,13 +203,13 @@ Public Class fDualLogin
 
     Private Sub infobutton1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles infobutton1.Click
 
-        Call ats.MessageBox(Me, ats.GetText(Me.Name, 30), MsgBoxStyle.Information, ats.msgboxtitle, CType(0, MsgBoxResult))
+        Call galvefen.MessageBox(Me, galvefen.GetText(Me.Name, 30), MsgBoxStyle.Information, galvefen.msgboxtitle, CType(0, MsgBoxResult))
 
     End Sub
 
     Private Sub logoutbutton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles logoutbutton.Click
 
-        If ats.MessageBox(Me, ats.GetText(Me.Name, 31), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ats.msgboxtitle, CType(0, MsgBoxResult)) = MsgBoxResult.No Then Exit Sub
+        If galvefen.MessageBox(Me, galvefen.GetText(Me.Name, 31), MsgBoxStyle.Question + MsgBoxStyle.YesNo, galvefen.msgboxtitle, CType(0, MsgBoxResult)) = MsgBoxResult.No Then Exit Sub
 
         If Me.logincontext.adminisonline Then Call sendlogoutmessage()
 
@@ -227,7 +227,7 @@ Public Class fDualLogin
         Me.loginpanel.Visible = True
         Me.loggedpanel.Visible = False
         Me.usertextbox.Focus()
-        Me.statuslabel.Text = ats.GetText(Me.Name, 20)
+        Me.statuslabel.Text = galvefen.GetText(Me.Name, 20)
 
     End Sub
 
@@ -248,9 +248,9 @@ Public Class fDualLogin
     Private Sub fDualLogin_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         ' No confirmation while the whole application or the owning window is closing.
-        If Me.loginstatus = 2 AndAlso Not atsskin.Skin.mastercloseflag AndAlso Not ats.windowcloseflag Then
+        If Me.loginstatus = 2 AndAlso Not atsskin.Skin.mastercloseflag AndAlso Not galvefen.windowcloseflag Then
 
-            If ats.MessageBox(Me, ats.GetText(Me.Name, 31), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ats.msgboxtitle, CType(0, MsgBoxResult)) = MsgBoxResult.No Then
+            If galvefen.MessageBox(Me, galvefen.GetText(Me.Name, 31), MsgBoxStyle.Question + MsgBoxStyle.YesNo, galvefen.msgboxtitle, CType(0, MsgBoxResult)) = MsgBoxResult.No Then
                 e.Cancel = True
                 Exit Sub
             End If

@@ -62,7 +62,7 @@ Public Class fNote
 
     Private Sub fNote_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
         ' Load language texts
-        Call ats.LoadTexts(Me)
+        Call galvefen.LoadTexts(Me)
 
         ' Resize notebox to help for the name changing
         If Not setupallowname Then

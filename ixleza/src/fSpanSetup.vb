@@ -24,7 +24,7 @@ Public Class fSpanSetup
    
     Private Sub fSpanSetup_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
-        ats.loadtexts(Me)
+        galvefen.LoadTexts(Me)
 
         SComboBox1.selectedIndex = 0
 

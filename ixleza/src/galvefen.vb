@@ -5,7 +5,7 @@ Imports atscommon
 
 ''' <summary>
 ''' The program module: texts, local settings, message boxes, the logged-in system and the events
-''' its servers send. Some files reach it as ats.
+''' its servers send.
 ''' </summary>
 Public Module galvefen
 
