@@ -90,7 +90,7 @@ Public Class fMessageBox
         If (style And MsgBoxStyle.YesNo) = MsgBoxStyle.YesNo Then
             buttonlayout = 2
             ' For example, width 224, button 80 and factor 1 give (224 - 160 - 20) / 2 = 22.
-            buttonx = (ClientSize.Width - 2 * firstbutton.Width - 20 * monitordpixfactor) / 2.0
+            buttonx = (ClientSize.Width - 2 * firstbutton.Width - BUTTONSPACER * monitordpixfactor) / 2.0
         End If
 
         ' If the check reaches within a scaled 40 px of the first button, the form grows by twice
@@ -120,8 +120,8 @@ Public Class fMessageBox
                 firstbutton.Left = (ClientSize.Width - firstbutton.Width) / 2.0
 
             Case 2
-                firstbutton.Left = (ClientSize.Width - 2 * firstbutton.Width - 20 * monitordpixfactor) / 2.0
-                secondbutton.Left = firstbutton.Left + firstbutton.Width + CInt(20 * monitordpixfactor)
+                firstbutton.Left = (ClientSize.Width - 2 * firstbutton.Width - BUTTONSPACER * monitordpixfactor) / 2.0
+                secondbutton.Left = firstbutton.Left + firstbutton.Width + CInt(BUTTONSPACER * monitordpixfactor)
 
         End Select
 
@@ -224,9 +224,9 @@ Public Class fMessageBox
         SuspendLayout()
 
         ' form size
-        Width = drawskinsideborder + messagelabel.Left + messagelabel.Width + CInt(20 * monitordpixfactor) + drawskinsideborder
+        Width = drawskinsideborder + messagelabel.Left + messagelabel.Width + CInt(ADDWIDTH * monitordpixfactor) + drawskinsideborder
         ' For example, label top 20 and height 13 at factor 1 give 108 plus the skin borders.
-        Height = drawskintopborder + messagelabel.Top + messagelabel.Height + CInt(75 * monitordpiyfactor) + drawskinbottomborder
+        Height = drawskintopborder + messagelabel.Top + messagelabel.Height + CInt(ADDHEIGHT * monitordpiyfactor) + drawskinbottomborder
 
         ' location
         Dim locationx As Integer
