@@ -78,13 +78,13 @@ Public Class CustomGeckoPromptService
     ''' </summary>
     Private Function PromptAuth(aChannel As Gecko.nsIChannel, level As UInt32, authInfo As Gecko.nsIAuthInformation) As Boolean Implements Gecko.nsIAuthPrompt2.PromptAuth
 
-        Dim orginaluri As nsIURI = aChannel.GetOriginalURIAttribute()
+        Dim originaluri As nsIURI = aChannel.GetOriginalURIAttribute()
         Dim host As New nsAUTF8String
         Dim path As New nsAUTF8String
 
-        orginaluri.GetHostAttribute(host)
-        orginaluri.GetPathQueryRefAttribute(path)
-        Dim port As Integer = orginaluri.GetPortAttribute()
+        originaluri.GetHostAttribute(host)
+        originaluri.GetPathQueryRefAttribute(path)
+        Dim port As Integer = originaluri.GetPortAttribute()
 
         Dim hostname As String = host.ToString()
         Dim pathname As String = path.ToString()

@@ -34,10 +34,10 @@ Public Class fServers
         systemcombo.Properties.BeginUpdate()
         systemcombo.AddItemWithCare(galvefen.GetText(Name, 9))
         If setupall Then
-            For Each atx In galvefen.GetAdminContextList
-                If atx.firstconnected Then
-                    systemcombo.AddItemWithCare(atx.name)
-                    admincontextlist.Add(atx.internalid)
+            For Each admincontext In galvefen.GetAdminContextList
+                If admincontext.firstconnected Then
+                    systemcombo.AddItemWithCare(admincontext.name)
+                    admincontextlist.Add(admincontext.internalid)
                 End If
             Next
 
@@ -120,8 +120,8 @@ Public Class fServers
     End Sub
 
     Private Sub TreeList1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeList1.MouseDoubleClick
-        Dim eventargs As DevExpress.XtraTreeList.TreeListHitInfo = TreeList1.CalcHitInfo(e.Location)
-        If eventargs.Node IsNot Nothing Then
+        Dim hitinfo As DevExpress.XtraTreeList.TreeListHitInfo = TreeList1.CalcHitInfo(e.Location)
+        If hitinfo.Node IsNot Nothing Then
             ' SButton1 stays disabled until a node gets focus, so a double-click never confirms an
             ' empty choice.
             If SButton1.Enabled Then

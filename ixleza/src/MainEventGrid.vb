@@ -107,7 +107,7 @@ Public Class MainEventGrid
 
     ' Handle incoming Events
     Public Sub HandleEvent(ByVal id As Long, ByVal context As MasterAdminContext, ByVal eventsourceid As Integer, ByVal time As DateTime, ByVal significancy As Integer, ByVal usermessage As String, ByVal data As String, ByVal eventid As String, ByVal extendedhandling As Integer, ByVal streamid As Integer, ByVal imageid As String, ByVal name1 As String, ByVal name2 As String, ByVal name3 As String)
-        Dim eventxposition As Integer
+        Dim eventrowhandle As Integer
 
         ' The sound plays before the pinned and significance checks, so it also plays when the
         ' grid is pinned or the message is GENERAL.
@@ -116,9 +116,9 @@ Public Class MainEventGrid
         If _Pinned = True Then Exit Sub
 
         ' Integer.MinValue is the grid's invalid row handle, returned when no row has this id.
-        eventxposition = eventgrid.LocateByValue("id", id)
-        If eventxposition <> Integer.MinValue Then
-            eventgrid.FocusedRowHandle = eventxposition
+        eventrowhandle = eventgrid.LocateByValue("id", id)
+        If eventrowhandle <> Integer.MinValue Then
+            eventgrid.FocusedRowHandle = eventrowhandle
         End If
 
         ' We don't react on GENERAL messages.
@@ -145,9 +145,9 @@ Public Class MainEventGrid
         autoselectflag = True
 
         ' Select row if we are allowed to do it.
-        If eventxposition <> Integer.MinValue Then
-            If Not eventgrid.IsRowSelected(eventxposition) Then
-                eventgrid.SelectRow(eventxposition)
+        If eventrowhandle <> Integer.MinValue Then
+            If Not eventgrid.IsRowSelected(eventrowhandle) Then
+                eventgrid.SelectRow(eventrowhandle)
             Else
                 ' Selecting a row that is already selected does not change the selection, so
                 ' SelectionChanged would not fire. The handler is called directly so the event
@@ -163,14 +163,14 @@ Public Class MainEventGrid
 
     ' Handle incoming Actions
     Public Sub HandleAction(ByVal id As Long, ByVal devicetext As String, ByVal sourcetext As String, ByVal time As DateTime, ByVal significancy As Integer, ByVal usermessage As String, ByVal data As String)
-        Dim eventxposition As Integer
+        Dim eventrowhandle As Integer
 
         playeventsound(significancy)
 
         If _Pinned Then Return
 
-        eventxposition = eventgrid.LocateByValue("id", id)
-        If eventxposition <> Integer.MinValue Then eventgrid.FocusedRowHandle = eventxposition
+        eventrowhandle = eventgrid.LocateByValue("id", id)
+        If eventrowhandle <> Integer.MinValue Then eventgrid.FocusedRowHandle = eventrowhandle
 
         ' We don't react on GENERAL messages.
         If significancy = 1 Then
@@ -474,15 +474,15 @@ Public Class MainEventGrid
 
     Private Sub eventgrid_MouseMove(sender As Object, e As MouseEventArgs) Handles eventgrid.MouseMove
 
-        Dim cursormici As Cursor = Cursors.Default
+        Dim newcursor As Cursor = Cursors.Default
 
         If containshyperlink(e.Location) Then
-            cursormici = Cursors.Hand
+            newcursor = Cursors.Hand
         End If
 
         ' The cursor is assigned only when it changes, not on every mouse move.
-        If EventGridControl.Cursor = cursormici Then Return
-        EventGridControl.Cursor = cursormici
+        If EventGridControl.Cursor = newcursor Then Return
+        EventGridControl.Cursor = newcursor
 
     End Sub
 

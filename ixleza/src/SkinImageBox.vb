@@ -128,7 +128,7 @@ Public Class SkinImageBox
 
             Dim target As SizeF
             Dim source As SizeF
-            Dim removeme As New PointF
+            Dim offset As New PointF
 
             target = ClientSize
             source = imageproperty.Size
@@ -138,19 +138,19 @@ Public Class SkinImageBox
                     Dim realimagesize As SizeF = target
                     realimagesize.Width = realimagesize.Width / imageratioproperty
                     realimagesize.Height = realimagesize.Height / imageratioproperty
-                    getimageareaf(realimagesize, False, True, source, removeme)
+                    getimageareaf(realimagesize, False, True, source, offset)
                     ' Centers the reduced area in the client. Client 200x100 at ratio 2 gives a
                     ' 100x50 area; a 400x100 image becomes 100x25 at (50, 37.5).
-                    removeme.X = removeme.X + (target.Width - realimagesize.Width) / 2
-                    removeme.Y = removeme.Y + (target.Height - realimagesize.Height) / 2
+                    offset.X = offset.X + (target.Width - realimagesize.Width) / 2
+                    offset.Y = offset.Y + (target.Height - realimagesize.Height) / 2
                     If imagemodeproperty = SkinImageMode.TOP Then
                         ' TOP keeps the horizontal centering but pins the image to the top edge.
-                        removeme.Y = 0
+                        offset.Y = 0
                     End If
                 Case SkinImageMode.FILL
-                    getimageareaf(target, True, False, source, removeme)
+                    getimageareaf(target, True, False, source, offset)
                 Case SkinImageMode.GROW
-                    getimageareaf(target, True, True, source, removeme)
+                    getimageareaf(target, True, True, source, offset)
             End Select
 
             Dim attr As New ImageAttributes
@@ -158,7 +158,7 @@ Public Class SkinImageBox
             attr.SetWrapMode(Drawing2D.WrapMode.TileFlipXY)
 
             ' source now holds the drawn size, and the whole image is scaled into it.
-            e.Graphics.DrawImage(imageproperty, New Rectangle(CInt(removeme.X), CInt(removeme.Y), CInt(source.Width), CInt(source.Height)), 0, 0, imageproperty.Width, imageproperty.Height, GraphicsUnit.Pixel, attr)
+            e.Graphics.DrawImage(imageproperty, New Rectangle(CInt(offset.X), CInt(offset.Y), CInt(source.Width), CInt(source.Height)), 0, 0, imageproperty.Width, imageproperty.Height, GraphicsUnit.Pixel, attr)
             attr.Dispose()
 
         End If

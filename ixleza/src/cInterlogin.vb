@@ -13,14 +13,14 @@ Public Class cInterlogin
     ''' hashpassword is the MD5 hash of the decrypted password.
     ''' </summary>
     Public Shared Function Deserialize(ByVal data As String) As cInterlogin
-        Dim data2() As String = atscomm.StringHelper.SafeSplit(0, data)
+        Dim parts() As String = atscomm.StringHelper.SafeSplit(0, data)
         Dim interlogin As New cInterlogin
         With interlogin
-            .id = atscomm.Converter.ToInteger(data2(0), True)
-            .name = data2(1)
-            .server = data2(2)
-            .username = data2(3)
-            .plainpassword = atscomm.MainCrypt.DecryptStringToString(data2(4), Nothing, Nothing)
+            .id = atscomm.Converter.ToInteger(parts(0), True)
+            .name = parts(1)
+            .server = parts(2)
+            .username = parts(3)
+            .plainpassword = atscomm.MainCrypt.DecryptStringToString(parts(4), Nothing, Nothing)
             .hashpassword = atscommon.HashHelper.MD5Hash(.plainpassword)
         End With
         Return interlogin
@@ -30,9 +30,9 @@ Public Class cInterlogin
         Dim ret As New SortedList(Of Integer, cInterlogin)
         ' An empty string yields an empty list instead of one blank entry.
         If data = "" Then Return ret
-        Dim data2() As String = atscomm.StringHelper.SafeSplit(1, data)
-        For ctr1 As Integer = 0 To UBound(data2)
-            Dim item As cInterlogin = cInterlogin.Deserialize(data2(ctr1))
+        Dim items() As String = atscomm.StringHelper.SafeSplit(1, data)
+        For ctr1 As Integer = 0 To UBound(items)
+            Dim item As cInterlogin = cInterlogin.Deserialize(items(ctr1))
             ' SortedList.Add throws on a duplicate id, so each id may appear only once.
             ret.Add(item.id, item)
         Next

@@ -70,7 +70,7 @@ Public Class fSpanSetup
     ''' <summary>
     ''' Only the custom option makes the count and unit editable.
     ''' </summary>
-    Private Sub RadioButton4_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles RadioButton5.CheckedChanged
+    Private Sub RadioButton5_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles RadioButton5.CheckedChanged
         NumericUpDown1.Enabled = RadioButton5.Checked
         SComboBox1.Enabled = RadioButton5.Checked
     End Sub
