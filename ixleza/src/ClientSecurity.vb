@@ -290,7 +290,6 @@ Public Class ClientSecurity
     ''' key 0 means no camera.
     ''' </summary>
     Public Function GetRestrictionDictionary(ByVal servercontext As Short, ByVal ParamArray requiredpermissions() As atscommon.SecurityCommon.CameraPermissions) As Dictionary(Of Short, Object)
-        Dim peernum As Short = servercontext + 1
         Dim m As New Dictionary(Of Short, Object)
         Dim filter As String
 
@@ -374,7 +373,6 @@ Public Class ClientSecurity
     ''' device ids such as "2,5,9".
     ''' </summary>
     Public Function GetRestrictionString(ByVal servercontext As Short, ByVal ParamArray requiredpermissions() As atscommon.SecurityCommon.CameraPermissions) As String
-        Dim peernum As Short = servercontext + 1
         Dim filter As String
         If admincontext.servers(servercontext) Is Nothing Then Return "0"
 

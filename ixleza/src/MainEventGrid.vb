@@ -345,11 +345,8 @@ Public Class MainEventGrid
 #Region " Event Grid Functionality "
 
     Private Sub eventgrid_RowClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraGrid.Views.Grid.RowClickEventArgs) Handles eventgrid.RowClick
-        Dim row As ALARMSRow
 
         If e.RowHandle <> Integer.MinValue Then
-            row = DirectCast(eventgrid.GetDataRow(e.RowHandle), ALARMSRow)
-
             If reselectflag Then
                 eventgridhelper_SelectionChanged()
             End If

@@ -60,7 +60,6 @@ Public Class cExtraData
 
         Dim t As New cExtraData
         Dim index As Integer = 4
-        Dim taglength As Integer
         Dim tagvalue As Integer
         Dim count As Integer
 

@@ -441,8 +441,8 @@ Public Module galvefen
                 End If
                 If observergrid IsNot Nothing Then observergrid.EventTextCallback(command(2), textid, command(4))
             Case "user duallogin"
-                For Each open As Form In Application.OpenForms.OfType(Of fDualLogin).ToArray
-                    CType(open, fDualLogin).DualLoginCallback(context, Converter.ToLong(command(2), True), command(3), Converter.ToInteger(command(4), True), Converter.ToLong(command(5), True))
+                For Each open As fDualLogin In Application.OpenForms.OfType(Of fDualLogin).ToArray
+                    open.DualLoginCallback(context, Converter.ToLong(command(2), True), command(3), Converter.ToInteger(command(4), True), Converter.ToLong(command(5), True))
                 Next
         End Select
     End Sub
